@@ -165,7 +165,7 @@ Public Class FenmelixRegistrationInfo
     ''' <summary>
     ''' Main Registration Process
     ''' </summary>
-    Public Shared Sub RegistrationCheckingProcess(ByRef ExpReg As FenmelixRegistrationInfo, ACTAPP As Act.UI.ActApplication, ByVal AppName As String, appversion As String, AppKey As String, SoftwareCode As String, TrialDays As Integer)
+    Public Shared Function RegistrationCheckingProcess(ByRef ExpReg As FenmelixRegistrationInfo, ACTAPP As Act.UI.ActApplication, ByVal AppName As String, appversion As String, AppKey As String, SoftwareCode As String, TrialDays As Integer) As Boolean
 
 
         Dim regKey As RegistryKey
@@ -193,7 +193,7 @@ Public Class FenmelixRegistrationInfo
                     If Not ExpReg.Registered Then
                         TrialCheck = New FormTrial(ExpReg, AppName, SoftwareCode, TrialDays, AppKey)
                         If TrialCheck.ShowDialog <> Windows.Forms.DialogResult.OK Then
-                            Exit Sub
+                            Return False
                         End If
                     End If
 
@@ -202,7 +202,9 @@ Public Class FenmelixRegistrationInfo
         End If
 
 
-    End Sub
+        Return True
+
+    End Function
 
 #End Region
 

@@ -255,7 +255,7 @@ Public Class frmMain
         If sPassword Is Nothing OrElse sPassword = "" Then
             Dim MyGetPassword As New frmPassword(False, "")
             If MyGetPassword.ShowDialog() = DialogResult.OK Then
-                sPassword = MyGetPassword.ReturnedValue
+                ChangePassword(MyGetPassword.ReturnedValue)
             Else
                 MessageBox.Show("Save operation aborted. No password set.", cAppName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Exit Sub
@@ -291,8 +291,7 @@ Public Class frmMain
             ' An unchanged password writes nothing.
             If sPassword <> MyGetPassword.ReturnedValue Then
                 ' For security reasons we need to also re-save data (encrypt) this file
-                sPassword = MyGetPassword.ReturnedValue
-                SavePassword(sPassword, cSchemesFile, cUsersFile)
+                ChangePassword(MyGetPassword.ReturnedValue)
             End If
         End If
 

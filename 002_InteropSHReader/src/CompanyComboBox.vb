@@ -140,9 +140,9 @@ Public Class CompanyComboBox
                     Dim llc As Object = _cbo
                     Dim pb As New PictureBox
                     If llc.Checked Then
-                        pb.Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Fenmelix.AdvFieldProtection.checked.gif"))
+                        pb.Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.checked.gif"))
                     Else
-                        pb.Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Fenmelix.AdvFieldProtection.unchecked.gif"))
+                        pb.Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.unchecked.gif"))
                     End If
 
                     pb.Size = New Size(13, 13)

@@ -132,9 +132,9 @@ Public Class GroupComboBox
         Get
 
             If Not _Field Is Nothing Then
-                ' Reads from the current contact through the mutable entity descriptor. The setter
+                ' Reads from the current group through the mutable entity descriptor. The setter
                 ' only writes the control's text, not the record.
-                Return CType(_Field, Act.Framework.MutableEntities.MutableEntityFieldDescriptor).GetValue(ACTAPP.ApplicationState.CurrentContact)
+                Return CType(_Field, Act.Framework.MutableEntities.MutableEntityFieldDescriptor).GetValue(ACTAPP.ApplicationState.CurrentGroup)
             Else
                 Return Nothing
             End If
@@ -189,9 +189,9 @@ Public Class GroupComboBox
 
                     Dim pb As New PictureBox
                     If c.Checked Then
-                        pb.Image = System.Drawing.Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("Fenmelix.AdvFieldProtection.checked.gif"))
+                        pb.Image = System.Drawing.Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("Interop.SHReader.checked.gif"))
                     Else
-                        pb.Image = System.Drawing.Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("Fenmelix.AdvFieldProtection.unchecked.gif"))
+                        pb.Image = System.Drawing.Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("Interop.SHReader.unchecked.gif"))
                     End If
 
                     pb.Size = New Size(13, 13)

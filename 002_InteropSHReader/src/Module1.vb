@@ -797,7 +797,7 @@ Module Module1
 
                     While enumArrTabsToHide.MoveNext
                         Try
-                            Dim lt As New LayoutTabPage(enumArrTabsToHide.Current.ToString, (1))
+                            Dim lt As New LayoutTabPage(enumArrTabsToHide.Current.ToString, Act.Framework.RecordType.Company)
                             lt.TabPage.Hide()
                             Dim tb As TabControl = lt.Parent
 
@@ -824,7 +824,7 @@ Module Module1
 
                     While enumArrTabsToHide.MoveNext
                         Try
-                            Dim lt As New LayoutTabPage(enumArrTabsToHide.Current.ToString, 3)
+                            Dim lt As New LayoutTabPage(enumArrTabsToHide.Current.ToString, Act.Framework.RecordType.Group)
                             lt.TabPage.Hide()
                             Dim tb As TabControl = lt.Parent
 

@@ -2,7 +2,7 @@ Imports System.IO
 Imports Microsoft.Win32
 
 
-Module modReadSettingsFiles
+Public Module modReadSettingsFiles
 
 
 	''' <summary>
@@ -13,35 +13,23 @@ Module modReadSettingsFiles
 		Dim s As String = Crypto.EncryptString(NewPassword)
 		Key = Registry.CurrentUser.CreateSubKey("Software\ACT")
 		Key.SetValue(Plugin.cKeyPassword, s)
-		' Each file holds two length-prefixed strings. Only the first is replaced; the second
-		' is read and written back unchanged.
-		Dim fs As New FileStream(SchemeFileLocation, FileMode.Open)
-		Dim r As New BinaryReader(fs)
+		' Each file holds one line of encrypted tokens separated by ":", the password first. Only
+		' the password token is replaced; the other tokens are written back unchanged.
+		For Each FileLocation As String In New String() {SchemeFileLocation, UserFileLocation}
+			Dim r As New StreamReader(FileLocation)
+			Dim rest1 As String = r.ReadLine
+			r.Close()
 
-		Dim FilePassword As String = Crypto.DecryptString(r.ReadString)
-		Dim rest1 As String = r.ReadString
-		r.Close()
-
-		' The reader is closed before the file is reopened for writing.
-		Dim fs2 As New FileStream(SchemeFileLocation, FileMode.Open)
-		Dim w As New BinaryWriter(fs2)
-		w.Write(s)
-		w.Write(rest1)
-		w.Flush()
-		w.Close()
-
-		fs = New FileStream(UserFileLocation, FileMode.Open)
-		r = New BinaryReader(fs)
-		FilePassword = Crypto.DecryptString(r.ReadString)
-		rest1 = r.ReadString
-		r.Close()
-
-		fs2 = New FileStream(UserFileLocation, FileMode.Open)
-		w = New BinaryWriter(fs2)
-		w.Write(s)
-		w.Write(rest1)
-		w.Flush()
-		w.Close()
+			' The reader is closed before the file is reopened for writing.
+			Dim w As StreamWriter = File.CreateText(FileLocation)
+			If rest1 <> "" AndAlso rest1.IndexOf(":") > -1 Then
+				w.WriteLine(s & rest1.Substring(rest1.IndexOf(":")))
+			Else
+				w.WriteLine(s)
+			End If
+			w.Flush()
+			w.Close()
+		Next
 
 	End Sub
 
