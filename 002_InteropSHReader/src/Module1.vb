@@ -132,6 +132,7 @@ Module Module1
             If UsersDataFile.Exists = False Then
                 bLockIt = True
                 bLockItReason = "Users file has been removed. Please contact your database administrator for more details."
+                Return True
             Else
 
                 UsersDataFile = New FileInfo(Application.StartupPath & "\Plugins\Fenmelix\Advanced Field Protection\Data.dat")
@@ -139,7 +140,7 @@ Module Module1
                     bLockIt = True
                     bLockItReason = "Data file has been removed. Please contact your database administrator for more details."
                     Log.Write("DataFile.Exists=" & UsersDataFile.Exists)
-
+                    Return True
                 End If
 
                 'reset "permissions" and re-load them every time
@@ -172,7 +173,7 @@ Module Module1
                     Log.Write("Passwords don't match")
                     ' Only the match results are logged, never the password values.
                     Log.Write("Reg: ****- Data match: " & (sPassword = DataFileData.Password).ToString & "- User match: " & (sPassword = UserFileData.Password).ToString)
-                    Exit Function
+                    Return True
                 End If
 
 

@@ -190,7 +190,7 @@ Public Class Plugin
 				' CurrentViewChanged is subscribed only when some protection depends on the
 				' record. LayoutLoaded below still reaches the same handler through
 				' ACTAPP_LayoutChanged.
-				If arrFieldsToInitProtect.Count > 0 OrElse Selderio.IsOn Then
+				If arrFieldsToInitProtect.Count > 0 OrElse (Selderio IsNot Nothing AndAlso Selderio.IsOn) Then
 					AddHandler ACTAPP.CurrentViewChanged, AddressOf ACTAPP_CurrentViewChanged
 				End If
                 AddHandler ACTAPP.ApplicationState.LayoutLoaded, AddressOf ACTAPP_LayoutChanged

@@ -206,7 +206,7 @@ Namespace Act.UI
             Next
         End Sub
 
-        ''' <summary>Logs the user on, shows the first record of each kind and the contact detail view.</summary>
+        ''' <summary>Logs the user on and shows the contact detail view on the user's own record.</summary>
         Public Sub Logon(ByVal LogOn As String)
             Dim u As Users.User = Array.Find(ActFramework.Users.Users, Function(x) String.Equals(x.UserLogOn, LogOn, StringComparison.OrdinalIgnoreCase))
             If u Is Nothing Then Throw New ArgumentException("No such user: " & LogOn)
@@ -216,6 +216,7 @@ Namespace Act.UI
                 Dim records As List(Of MutableEntity) = ActFramework.GetRecords(t)
                 ApplicationState.SetCurrent(If(records.Count > 0, records(0), ActFramework.NewEntity(t.ToString.ToLower)))
             Next
+            If ActFramework.Contacts.GetMyRecord IsNot Nothing Then ApplicationState.SetCurrent(ActFramework.Contacts.GetMyRecord)
             RaiseEvent AfterLogon(Me, EventArgs.Empty)
             ShowView(ContactDetailView)
             ShowRecord()
@@ -355,7 +356,7 @@ Namespace Act.UI
             _Manager.Name = "Record Manager"
             y = Place(panel, "Record Manager", _Manager, y)
             If Type <> RecordType.Company Then
-                y = Place(panel, "Access", If(Type = RecordType.Group, CType(New GroupAccessorComposite, Control), New ContactAccessorComposite), y)
+                y = Place(panel, "Access", If(Type = RecordType.Group, New GroupAccessorComposite With {.Name = "Access"}, New ContactAccessorComposite With {.Name = "Access"}), y)
             End If
             If Type <> RecordType.Contact Then
                 Dim nav As New ComboBox With {.Name = "NavComboBox"}
@@ -380,7 +381,7 @@ Namespace Act.UI
             ' Controls of other add-ons that the layout places on this view.
             For Each p As String() In App.ActFramework.LayoutControls
                 If p(1) <> Type.ToString Then Continue For
-                Dim t As Type = Nothing
+                Dim t As Type = System.Type.GetType(p(2) & ", " & p(2).Substring(0, p(2).LastIndexOf(".")))
                 For Each a As Assembly In AppDomain.CurrentDomain.GetAssemblies
                     If t Is Nothing Then t = a.GetType(p(2))
                 Next

@@ -32,7 +32,11 @@ Public Module TestHost
         "field|Contact|TBL_CONTACT.VIP|VIP|Check|",
         "field|Contact|TBL_CONTACT.NOTES|Notes|Memo|",
         "field|Contact|TBL_CONTACT.BUSINESS_LINE1|Address 1|Text|Business",
+        "field|Contact|TBL_CONTACT.BUSINESS_LINE2|Address 2|Text|Business",
+        "field|Contact|TBL_CONTACT.BUSINESS_LINE3|Address 3|Text|Business",
         "field|Contact|TBL_CONTACT.BUSINESS_CITY|City|Text|Business",
+        "field|Contact|TBL_CONTACT.BUSINESS_STATE|State|Text|Business",
+        "field|Contact|TBL_CONTACT.BUSINESS_POSTALCODE|ZIP|Text|Business",
         "field|Contact|TBL_CONTACT.PHOTO|Photo|Picture|Personal",
         "field|Contact|TBL_CONTACT.SALESREP|Sales rep|Text|User",
         "control|Contact|Fenmelix.AdvancedLayoutControls.WebButton|btnWebsite|User",
@@ -95,6 +99,7 @@ Public Module TestHost
         Plugin.logonMatchInsteadOfRecordManager = False
         Dim m As Type = GetType(Plugin).Assembly.GetType("Interop.SHReader.Module1")
         m.GetField("ccContact", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
+        GetType(Plugin).GetField("arrDisabled", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
             f.Close()
         Next
@@ -114,5 +119,15 @@ Public Module TestHost
     Public Function Record(ByVal App As ActApplication, ByVal Type As Act.Framework.RecordType, ByVal ID As String) As Act.Framework.MutableEntities.MutableEntity
         Return App.ActFramework.GetRecords(Type).Find(Function(r) r.ID = New Guid(ID))
     End Function
+
+    ''' <summary>Shows the record of that kind and id, as the host's record navigation does.</summary>
+    Public Sub ShowRecord(ByVal App As ActApplication, ByVal Type As Act.Framework.RecordType, ByVal ID As String)
+        App.SetCurrentRecord(Record(App, Type, ID))
+    End Sub
+
+    Public Const John As String = "aaaaaaaa-0000-0000-0000-000000000001"
+    Public Const Eva As String = "aaaaaaaa-0000-0000-0000-000000000002"
+    Public Const Miller As String = "bbbbbbbb-0000-0000-0000-000000000001"
+    Public Const Fair As String = "cccccccc-0000-0000-0000-000000000001"
 
 End Module
