@@ -1,0 +1,160 @@
+Imports System.IO
+Imports System.Reflection
+Imports Act.UI
+Imports Interop.SHReader
+Imports Microsoft.Win32
+Imports Xunit
+Imports AFP = Fenmelix.AdvFieldProtection
+
+''' <summary>
+''' The administrator's registration check and trial form as an unregistered copy meets them
+''' (Tools > Advanced Field Protection...), and the XML settings reader.
+''' </summary>
+Public Class RegistrationTests
+
+    Private Const Refused As String = "The registration number entered is not valid for your current username."
+
+    <Fact>
+    Public Sub TrialInsideItsDaysRefusesWrongCodesAndOpensTheWindow()
+        Dim app As ActApplication = StartAdmin()
+        Dim seen As New List(Of String)
+        Drive(Sub() ToolsCommand(app).PerformClick(),
+              Sub(f As Form)
+                  seen.Add(Describe(f))
+                  If TypeOf f Is AFP.FormTrial Then
+                      Dim t As AFP.FormTrial = CType(f, AFP.FormTrial)
+                      Dim round As Integer = seen.Where(Function(s) s.StartsWith("FormTrial")).Count
+                      ' A code of the right length that no name gives (letters), then one too short.
+                      If round < 3 Then
+                          t.txtRegCode.Text = If(round = 1, "XXXXXXXXXXX", "123")
+                          t.btnRegister.PerformClick()
+                      Else
+                          t.btnContinue.PerformClick()
+                      End If
+                  ElseIf TypeOf f Is AFP.frmLogin Then
+                      CType(f, AFP.frmLogin).txtPassword.Text = "pw"
+                      CType(f, AFP.frmLogin).btnOK.PerformClick()
+                  Else
+                      f.Close()
+                  End If
+              End Sub)
+
+        Assert.Matches("^FormTrial: This trial version has \d+ day\(s\) left\.$", seen(0))
+        Assert.Equal({seen(0), "MessageBoxForm: " & Refused, seen(0), "MessageBoxForm: " & Refused, seen(0), "frmLogin", "frmMain"},
+                     seen.Select(Function(s) If(s.StartsWith("frm"), s.Split(":"c)(0), s)).ToArray)
+        Assert.Null(Registry.CurrentUser.CreateSubKey(AFP.Plugin.cAppKey & "\Registration").GetValue("admin"))
+    End Sub
+
+    <Fact>
+    Public Sub TrialPastItsDaysKeepsTheWindowClosed()
+        Dim app As ActApplication = StartAdmin()
+        ' The stamps clsLock keeps: first and last run 40 days back, where the trial has 21.
+        Dim first As RegistryKey = Registry.CurrentUser.CreateSubKey("Identities\{E125C281-A491-4334-86C6-1F129166342O}\Software\Microsoft\Windows\CurrentVersion")
+        Dim last As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Classes\Software\Microsoft\Windows\CurrentVersion\")
+        Dim firstName As String = Crypto.EncryptString("FirstRun" & Plugin.cSoftwareCode)
+        Dim lastName As String = Crypto.EncryptString("LastRun" & Plugin.cSoftwareCode)
+        Dim oldFirst As Object = first.GetValue(firstName), oldLast As Object = last.GetValue(lastName)
+        Dim stamp As String = Crypto.EncryptString(Now.AddDays(-40).ToString)
+        first.SetValue(firstName, stamp)
+        last.SetValue(lastName, stamp)
+        Dim seen As New List(Of String)
+        Dim checked As Boolean = True
+        Try
+            Drive(Sub()
+                      checked = AFP.FenmelixRegistrationInfo.RegistrationCheckingProcess(AFP.Plugin.ExpReg, app, AFP.Plugin.cAppName, AFP.Plugin.cAppVersion, AFP.Plugin.cAppKey, Plugin.cSoftwareCode, Plugin.cTrialDays)
+                      ToolsCommand(app).PerformClick()
+                  End Sub,
+                  Sub(f As Form)
+                      seen.Add(Describe(f))
+                      If TypeOf f Is AFP.FormTrial Then
+                          Dim t As AFP.FormTrial = CType(f, AFP.FormTrial)
+                          seen.Add("Continue " & t.btnContinue.Enabled)
+                          t.btnContinue.PerformClick()
+                          seen.Add("Open " & t.Visible)
+                          t.btnCancel.PerformClick()
+                      Else
+                          f.Close()
+                      End If
+                  End Sub)
+        Finally
+            If oldFirst Is Nothing Then first.DeleteValue(firstName, False) Else first.SetValue(firstName, oldFirst)
+            If oldLast Is Nothing Then last.DeleteValue(lastName, False) Else last.SetValue(lastName, oldLast)
+        End Try
+
+        Assert.False(checked)
+        Dim once As String() = {"FormTrial: The trial period is over.", "Continue False", "Open True"}
+        Assert.Equal(once.Concat(once).ToArray, seen.ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub IniReaderKeepsKeysAndSectionsInItsXmlFile()
+        Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString & ".xml")
+        Dim ini As New AFP.IniReader(file)
+        ini.SetKeyValue("Sync", "Server", "srv1")
+        ini.SetKeyValue("Sync", "Port", "80")
+        ini.SetKeyValue("Sync", "Port", "8080")
+        ini.SetKeyValue("Options", "Mode", "full", True)
+
+        Dim back As New AFP.IniReader(file)
+        Assert.Equal({"srv1", "8080", "none"}, {back.GetKeyValue("Sync", "Server"), back.GetKeyValue("Sync", "Port"), back.GetKeyValue("Sync", "Host", "none")})
+        Assert.Equal({"Sync", "Options"}, back.GetSections)
+        Assert.Equal({"Server", "Port"}, back.GetKeys("Sync"))
+        back.DeleteKey("Options", "Mode")
+        back.DeleteSection("Sync", True)
+
+        Dim after As New AFP.IniReader(file)
+        Assert.False(after.KeyExists("Options", "Mode") OrElse after.SectionExists("Sync"))
+        Assert.Null(after.GetSections)
+        IO.File.Delete(file)
+    End Sub
+
+    ''' <summary>The host with both plug-ins, admin logged on; the registry password "pw".</summary>
+    Private Function StartAdmin() As ActApplication
+        PrepareAddOn("pw", New Scheme, Admin)
+        Dim app As ActApplication = StartHost()
+        Call New AFP.Plugin().OnLoad(app)
+        app.Logon("admin")
+        Return app
+    End Function
+
+    Private Function ToolsCommand(ByVal App As ActApplication) As ToolStripItem
+        Return App.MenuToolbarManager.Items.First(Function(i) i.Text = AFP.Plugin.cAppName & "...")
+    End Function
+
+    ''' <summary>The form's type and, for the trial form and a message box, the text it shows.</summary>
+    Private Function Describe(ByVal f As Form) As String
+        Dim shown As String = ""
+        If TypeOf f Is AFP.FormTrial Then shown = CType(f, AFP.FormTrial).lblMessage.Text
+        Dim msg As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        If msg IsNot Nothing Then shown = CStr(msg.GetValue(f))
+        Return f.GetType.Name & ": " & shown
+    End Function
+
+    ''' <summary>
+    ''' Runs Start while a timer hands each newly topmost modal form to Act, from the message loop
+    ''' so that a dialog Act opens does not hold up the timer. After 20 s the forms are closed.
+    ''' </summary>
+    Private Sub Drive(ByVal Start As System.Action, ByVal Act As System.Action(Of Form))
+        Dim timer As New Timer With {.Interval = 100}
+        Dim deadline As Date = Now.AddSeconds(20)
+        Dim handled As Form = Nothing
+        AddHandler timer.Tick, Sub()
+                                   Dim top As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
+                                   If top Is Nothing Then Return
+                                   If Now > deadline Then
+                                       top.Close()
+                                   ElseIf top IsNot handled Then
+                                       handled = top
+                                       top.BeginInvoke(Sub() Act(top))
+                                   End If
+                               End Sub
+        timer.Start()
+        Try
+            Start()
+        Finally
+            timer.Stop()
+        End Try
+        Assert.True(Now <= deadline, "The dialogs did not finish in time.")
+    End Sub
+
+End Class
