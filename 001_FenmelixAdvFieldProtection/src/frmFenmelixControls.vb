@@ -95,9 +95,13 @@ Public Class frmFenmelixControls
 
         Dim ctrl As Object
 
-        ' Both lists are rebuilt from ticked items alone, so anything unticked drops out.
-        _arrFullProtect.Clear()
-        _arrHide.Clear()
+        ' This view's entries are rebuilt from ticked items alone, so anything unticked drops
+        ' out; the entries of the other views stay.
+        For Each arr As ArrayList In {_arrFullProtect, _arrHide}
+            For j As Integer = arr.Count - 1 To 0 Step -1
+                If CStr(arr(j)).StartsWith(CStr(_iView) & ",") Then arr.RemoveAt(j)
+            Next
+        Next
 
         For i As Integer = 0 To lstFullProtect.CheckedItems.Count - 1
 

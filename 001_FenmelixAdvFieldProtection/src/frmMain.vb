@@ -58,8 +58,8 @@ Public Class frmMain
                 sOldScheme = CStr(enm.Current)
                 sNewScheme = CStr(newSchemes.colNamesChanged(sOldScheme))
                 For i = 0 To lvwUsers.Items.Count - 1
-                    If lvwUsers.Items(i).SubItems(1).Text = sNewScheme Then
-                        lvwUsers.Items(i).SubItems(1).Text = sOldScheme
+                    If lvwUsers.Items(i).SubItems(cColumnWithCombo).Text = sNewScheme Then
+                        lvwUsers.Items(i).SubItems(cColumnWithCombo).Text = sOldScheme
                     End If
                 Next
             End While

@@ -66,6 +66,8 @@ Public Class frmSchemes
     Private bRecordMgrFull As Boolean
     Private bRecordMgrInit As Boolean
     Private bRecordMgrTab As Boolean
+    ''' <summary>Data.dat as it was when the editor opened, for Cancel.</summary>
+    Private sOriginalData As String
 
 #End Region
 
@@ -81,6 +83,7 @@ Public Class frmSchemes
         ' this DLL sits in the Plugins folder under the startup path.
         Dim finfo As New System.IO.FileInfo(Application.StartupPath & "\Plugins\Fenmelix.AdvancedLayoutControls.dll")
         bFenmelix = finfo.Exists
+        sOriginalData = IO.File.ReadAllText(Plugin.DataFileData.FileLocation)
 
         Populate_lstCategories()
         Populate_cboSchemes(Nothing)
@@ -119,8 +122,10 @@ Public Class frmSchemes
         If cHasSavedChanges Then
             If MessageBox.Show("Do you want to cancel all changes made?", Plugin.cAppName, MessageBoxButtons.YesNo, MessageBoxIcon.Question, _
             MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
-                ' Yes replaces the in-memory data with a new instance built from the same file
-                ' location and database name.
+                ' Yes writes back the file as it was when the editor opened and replaces the
+                ' in-memory data with a new instance read from it; no rename is carried over.
+                IO.File.WriteAllText(Plugin.DataFileData.FileLocation, sOriginalData)
+                colNamesChanged.Clear()
                 Plugin.DataFileData = New clsDataFileData(Plugin.DataFileData.FileLocation, Plugin.sDBName)
                 DialogResult = DialogResult.Cancel
             Else
@@ -167,6 +172,7 @@ Public Class frmSchemes
                 If cboSchemes.Items.Item(i).ToString = defaultValue Then
                     cboSchemes.SelectedIndex = i
                     If cboSchemes.Text <> cNewItem Then txtName.Text = defaultValue
+                    If cboSchemes.Text = cNewItem Then Exit For 'it has no settings to load
                     arrFieldsToFullyProtect = Plugin.DataFileData.GetItemsToProtect(defaultValue, clsDataFileData.ProtectType.Full)
                     arrFieldsToInitProtect = Plugin.DataFileData.GetItemsToProtect(defaultValue, clsDataFileData.ProtectType.Init)
                     arrTabsToHide = Plugin.DataFileData.GetItemsToProtect(defaultValue, clsDataFileData.ProtectType.Tabs)
@@ -304,6 +310,14 @@ Public Class frmSchemes
             MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
                 ' cboSchemes.Text is already the newly chosen scheme. The edits are stored under
                 ' txtName.Text, and the combo then reselects the new choice.
+                If txtName.Text = "" OrElse txtName.Text = cTypeAName Then
+                    ' As on OK, an unnamed scheme is not saved: the combo goes back to it.
+                    MessageBox.Show("Please give a name to your new scheme.", Plugin.cAppName, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    bSkip = True
+                    cboSchemes.Text = If(sCurrentScheme = "", cNewItem, sCurrentScheme)
+                    bSkip = False
+                    Exit Sub
+                End If
                 bSkip = True
                 SaveChanges(cboSchemes.Text)
                 bSkip = False
@@ -376,7 +390,8 @@ Public Class frmSchemes
     Private Sub lstCategories_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstCategories.SelectedIndexChanged
         'Here we go, it's like in cboSchemes_SelectedIndexChanged, now we're using this event
         'to handle the current settings.
-        If isDirty Then UpdateItemsToProtect()
+        ' The edits stay unsaved in the arrays, so the scheme stays dirty.
+        If isDirty Then UpdateItemsToProtect() : isDirty = True
         ' The index is converted straight to the enum, so the Contact and Company order in
         ' Populate_lstCategories must match their numeric RecordType values.
         If lstCategories.SelectedIndex < 2 Then
