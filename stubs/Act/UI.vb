@@ -135,6 +135,8 @@ Namespace Act.UI
         Public ReadOnly Property Plugins As New List(Of IPlugin)
 
         Private ReadOnly _Views As New Dictionary(Of String, Control)
+        ''' <summary>The views whose layout has loaded since the logon.</summary>
+        Private ReadOnly _Loaded As New HashSet(Of String)
         Private ReadOnly _ViewHost As New Panel With {.Dock = DockStyle.Fill}
         Private ReadOnly _Status As New Label With {.Dock = DockStyle.Bottom, .Height = 20}
 
@@ -227,11 +229,14 @@ Namespace Act.UI
             SaveCurrent()
             RaiseEvent BeforeLogoff(Me, EventArgs.Empty)
             ActFramework.CurrentUser = Nothing
+            _Loaded.Clear()
+            _CurrentViewName = Nothing
+            _CurrentView = Nothing
             _Status.Text = "Logged off"
         End Sub
 
         ''' <summary>
-        ''' Switches views. The first time a view shows, its layout loads (ViewLoaded, then
+        ''' Switches views. The first time a view shows after a logon, its layout loads (ViewLoaded, then
         ''' LayoutLoaded); every switch raises CurrentViewChanged, and entering or leaving the
         ''' contact list raises CurrentContactListChanged.
         ''' </summary>
@@ -239,8 +244,8 @@ Namespace Act.UI
             If Name = _CurrentViewName Then Exit Sub
             SaveCurrent()
             Dim wasList As Boolean = (_CurrentViewName = ContactListView)
-            Dim first As Boolean = Not _Views.ContainsKey(Name)
-            If first Then
+            Dim first As Boolean = _Loaded.Add(Name)
+            If Not _Views.ContainsKey(Name) Then
                 Select Case Name
                     Case CompanyDetailView : _Views(Name) = New DetailView(Me, RecordType.Company)
                     Case GroupDetailView : _Views(Name) = New DetailView(Me, RecordType.Group)

@@ -37,6 +37,7 @@ Public Class SchemeEditorTests
 
         app = StartHost() ' "re-start ACT! for any changes to take effect"
         app.Logon("anna")
+        ShowRecord(app, Act.Framework.RecordType.Contact, John)
         Assert.False(Find(app, "TBL_CONTACT.PHONE").Enabled)
         Assert.False(Find(app, "TBL_CONTACT.COMPANYNAME").Enabled)
         Assert.False(app.MenuToolbarManager.Items.Find(Function(i) i.Name.EndsWith("/replacedata")).Enabled)
