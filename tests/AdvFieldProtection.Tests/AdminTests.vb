@@ -1,0 +1,199 @@
+Imports Act.UI
+Imports Interop.SHReader
+Imports Xunit
+Imports AFP = Fenmelix.AdvFieldProtection
+
+''' <summary>
+''' The administrator's plug-in as the administrator meets it: the Tools command of the host, the
+''' dialogs it opens, and the reader plug-in applying the result at the next logon.
+''' </summary>
+Public Class AdminTests
+
+    ''' <summary>The forms and message texts met, in order.</summary>
+    Private ReadOnly Seen As New List(Of String)
+
+    ''' <summary>
+    ''' Runs Action (which opens modal dialogs) while a timer hands the topmost dialog to Handle;
+    ''' Mono's message boxes are closed here after their text is noted. Bounded at 20 s.
+    ''' </summary>
+    Private Sub Drive(ByVal Action As System.Action, ByVal Handle As Action(Of Form))
+        Dim deadline As Date = Now.AddSeconds(20)
+        Dim t As New Timer With {.Interval = 100}
+        Dim busy As New HashSet(Of Form)
+        AddHandler t.Tick, Sub()
+                               Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso Not TypeOf x Is ActApplication)
+                               If f Is Nothing Then Exit Sub
+                               If f.GetType.Name = "MessageBoxForm" Then
+                                   Seen.Add(CStr(f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                                   f.Close()
+                               ElseIf Now > deadline Then
+                                   f.Close()
+                               ElseIf busy.Add(f) Then
+                                   Seen.Add(f.GetType.Name)
+                                   ' Posted, so that a dialog it opens runs while this timer ticks on.
+                                   f.BeginInvoke(Sub()
+                                                     Handle(f)
+                                                     busy.Remove(f)
+                                                 End Sub)
+                               End If
+                           End Sub
+        t.Start()
+        Try
+            Action()
+        Finally
+            t.Stop()
+        End Try
+    End Sub
+
+    ''' <summary>A host logged on as the administrator, with the admin plug-in loaded as the host loads it.</summary>
+    Private Function StartAdmin() As ActApplication
+        Dim app As ActApplication = StartHost()
+        app.Logon("admin")
+        Dim adm As New AFP.Plugin
+        adm.OnLoad(app)
+        Return app
+    End Function
+
+    Private Shared Sub ClickTools(ByVal App As ActApplication)
+        Dim tools = CType(App.MenuToolbarManager.Items.Find(Function(i) i.Name = "act-ui://com.act/application/menu/tools"), ToolStripMenuItem)
+        tools.DropDownItems(0).PerformClick()
+    End Sub
+
+    ''' <summary>Runs the Tools command, passing the trial and the login with "pw", and hands frmMain to Handle, any other dialog to Other.</summary>
+    Private Sub WithMain(ByVal App As ActApplication, ByVal Handle As Action(Of AFP.frmMain), Optional ByVal Other As Action(Of Form) = Nothing)
+        Drive(Sub() ClickTools(App),
+              Sub(f)
+                  If TypeOf f Is AFP.FormTrial Then
+                      CType(f, AFP.FormTrial).btnContinue.PerformClick()
+                  ElseIf TypeOf f Is AFP.frmLogin Then
+                      CType(f, AFP.frmLogin).txtPassword.Text = "pw"
+                      CType(f, AFP.frmLogin).btnOK.PerformClick()
+                  ElseIf TypeOf f Is AFP.frmMain Then
+                      Handle(CType(f, AFP.frmMain))
+                  Else
+                      Other(f)
+                  End If
+              End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ToolsCommandRunsTrialThenLoginThenMain()
+        PrepareAddOn("pw", New Scheme, Anna)
+        Dim app As ActApplication = StartAdmin()
+        Dim tries As Integer = 0
+        Drive(Sub() ClickTools(app),
+              Sub(f)
+                  If TypeOf f Is AFP.FormTrial Then CType(f, AFP.FormTrial).btnContinue.PerformClick()
+                  If TypeOf f Is AFP.frmLogin Then
+                      tries += 1
+                      CType(f, AFP.frmLogin).txtPassword.Text = If(tries = 1, "wrong", "pw")
+                      CType(f, AFP.frmLogin).btnOK.PerformClick()
+                  End If
+                  If TypeOf f Is AFP.frmMain Then CType(f, AFP.frmMain).btnCancel.PerformClick()
+              End Sub)
+        Assert.Equal({"FormTrial", "frmLogin", "The password is invalid!", "frmLogin", "frmMain"}, Seen)
+    End Sub
+
+    <Fact>
+    Public Sub SchemeChosenInMainAppliesToThatUserAtLogon()
+        Dim s As New Scheme
+        s.Full.Add("TBL_CONTACT.PHONE")
+        PrepareAddOn("pw", s, Admin)
+        Dim app As ActApplication = StartAdmin()
+        WithMain(app, Sub(m)
+                          ' The administrator clicks anna's scheme cell, picks the scheme, widens a column and presses OK.
+                          Dim row As ListViewItem = m.lvwUsers.Items.Cast(Of ListViewItem).First(Function(i) i.Text = Anna)
+                          Dim x As Integer = m.lvwUsers.Columns(0).Width + m.lvwUsers.Columns(1).Width + 5
+                          GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m.lvwUsers, {New MouseEventArgs(MouseButtons.Left, 1, x, row.Bounds.Y + 2, 0)})
+                          m.cboFloating.SelectedItem = "Sales"
+                          m.lvwUsers.Columns(1).Width = 150
+                          m.btnOK.PerformClick()
+                      End Sub)
+        Assert.Contains("You need to re-start ACT! for any changes to take effect!", Seen)
+        Assert.Equal(150, Microsoft.Win32.Registry.CurrentUser.CreateSubKey(Plugin.cAppKey & "\Application").GetValue("ColWidth1"))
+
+        app.Logon("anna")
+        Assert.False(Find(app, "TBL_CONTACT.PHONE").Enabled)
+        Assert.True(Find(app, "TBL_CONTACT.COMPANYNAME").Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub UserListHonoursActiveAndInactiveFlags()
+        Dim app As ActApplication = StartHost()
+        Dim active As New AFP.lbACTUsers With {.ShowInactiveUsers = False}
+        active.Populate(app)
+        Dim inactive As New AFP.lbACTUsers With {.ShowActiveUsers = False}
+        inactive.Populate(app)
+        Assert.Equal({"Ada Admin", "Anna Sales"}, active.Items.Cast(Of Act.Framework.Users.User).Select(Function(u) u.DisplayName).ToArray)
+        Assert.Equal({"Bert Field"}, inactive.Items.Cast(Of Act.Framework.Users.User).Select(Function(u) u.DisplayName).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub ChangedPasswordAndLaterSaveKeepTheReaderApplyingTheScheme()
+        Dim s As New Scheme
+        s.Full.Add("TBL_CONTACT.PHONE")
+        PrepareAddOn("pw", s, Anna)
+        Dim app As ActApplication = StartAdmin()
+        Dim tries As Integer
+        WithMain(app, Sub(m)
+                          m.mnuPassword.PerformClick()
+                          m.btnOK.PerformClick()
+                      End Sub,
+                 Sub(f)
+                     ' A wrong current password, then a confirmation that differs, then the right entries.
+                     Dim p = CType(f, AFP.frmPassword)
+                     tries += 1
+                     p.txtCurrent.Text = If(tries = 1, "wrong", "pw")
+                     p.txtNew.Text = "new"
+                     p.txtConfirm.Text = If(tries = 2, "other", "new")
+                     p.btnOK.PerformClick()
+                 End Sub)
+        Assert.Equal({"FormTrial", "frmLogin", "frmMain", "frmPassword", "The password is invalid!", "frmPassword", "The passwords do not match.", "frmPassword"}, Seen)
+
+        app.Logon("anna")
+        Assert.False(Plugin.bLockIt, Plugin.bLockItReason)
+        Assert.False(Find(app, "TBL_CONTACT.PHONE").Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub SyncEnvironmentIsStoredOnOkOnlyAndAsksForRestart()
+        PrepareAddOn("pw", New Scheme, Anna)
+        Dim app As ActApplication = StartAdmin()
+        Dim opened As Integer
+        WithMain(app, Sub(m)
+                          m.mnuSyncOptions.PerformClick()
+                          m.mnuSyncOptions.PerformClick()
+                      End Sub,
+                 Sub(f)
+                     Dim o = CType(f, AFP.frmSyncOptions)
+                     opened += 1
+                     o.txtDBName.Text = "otherdb"
+                     If opened = 1 Then o.btnCancel.PerformClick() Else o.btnOK.PerformClick()
+                 End Sub)
+        Assert.Equal({"FormTrial", "frmLogin", "frmMain", "frmSyncOptions", "frmSyncOptions", "Please close ACT! for the changes to take effect."}, Seen)
+        Assert.Equal("otherdb", Microsoft.Win32.Registry.CurrentUser.CreateSubKey(Plugin.cAppKey & "\Application").GetValue(DBName))
+    End Sub
+
+    <Fact>
+    Public Sub AboutRefusesAWrongCodeAndAbsentManualGetsItsMessage()
+        PrepareAddOn("pw", New Scheme, Anna)
+        Dim app As ActApplication = StartAdmin()
+        Dim about As AFP.FormAboutReg
+        WithMain(app, Sub(m)
+                          m.mnuAbout.PerformClick()
+                          m.mnuManual.PerformClick()
+                          m.btnCancel.PerformClick()
+                      End Sub,
+                 Sub(f)
+                     about = CType(f, AFP.FormAboutReg)
+                     ' Letters where the code needs digits: a code that cannot pass.
+                     about.txtRegCode.Text = "AAAAAAAAAAA"
+                     about.btnOK.PerformClick()
+                 End Sub)
+        Assert.Equal({Plugin.cAppName, "Version " & Plugin.cAppVersion, "User: admin"}, {about.lblAppName.Text, about.lblVersion.Text, about.lblUser.Text})
+        Assert.Equal("AAAAAAAAAAA", AFP.Plugin.ExpReg.RegCode)
+        Assert.Equal({"FormTrial", "frmLogin", "frmMain", "FormAboutReg", "The registration number entered is not valid for your current username.",
+                      "Unable to locate the User's manual or Adobe Reader is not installed on this machine."}, Seen)
+    End Sub
+
+End Class
