@@ -36,8 +36,9 @@ Public Class clsTraceLog
        
        Private Sub InitializeLogFile(ByVal AppName As String, ByVal Version As String)
            Try
-               ' CreateText overwrites any existing log with the same name.
-               _sw = File.CreateText(_FileName)
+               ' This overwrites any existing log with the same name. The log of an earlier logon
+               ' in the same session is never closed, so the file is shared with it.
+               _sw = New StreamWriter(New FileStream(_FileName, FileMode.Create, FileAccess.Write, FileShare.ReadWrite))
                ' Goes through Write so each header line gets a timestamp. This works because
                ' tracing is already on.
                Write("ACT Version: " & GetInfoFromACTReg("Act7Updater", "LastAppliedUpdateVersion"))

@@ -250,6 +250,8 @@ Public Class ReaderTests
         PrepareAddOn("pw", NewScheme("TBL_CONTACT.PHONE"), Anna)
         File.WriteAllText(AddOnFile("Serial.dat"), Crypto.EncryptString(Plugin.cAppName & "WRONG-SERIAL"))
         Dim app As ActApplication = StartHost()
+        app.Logon("admin")
+        ' Each logon starts the trace afresh, the earlier one still open.
         app.Logon("anna")
 
         Dim log As String = File.ReadAllText(AddOnFile("TraceReader.log"))

@@ -100,7 +100,6 @@ Public Module TestHost
         Dim m As Type = GetType(Plugin).Assembly.GetType("Interop.SHReader.Module1")
         m.GetField("ccContact", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
         GetType(Plugin).GetField("arrDisabled", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
-        If Plugin.Log IsNot Nothing Then CType(GetType(clsTraceLog).GetField("_sw", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Plugin.Log), StreamWriter)?.Close()
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
             f.Close()
         Next
