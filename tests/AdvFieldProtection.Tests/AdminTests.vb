@@ -17,32 +17,15 @@ Public Class AdminTests
     ''' Mono's message boxes are closed here after their text is noted. Bounded at 20 s.
     ''' </summary>
     Private Sub Drive(ByVal Action As System.Action, ByVal Handle As Action(Of Form))
-        Dim deadline As Date = Now.AddSeconds(20)
-        Dim t As New Timer With {.Interval = 100}
-        Dim busy As New HashSet(Of Form)
-        AddHandler t.Tick, Sub()
-                               Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso Not TypeOf x Is ActApplication)
-                               If f Is Nothing Then Exit Sub
-                               If f.GetType.Name = "MessageBoxForm" Then
-                                   Seen.Add(CStr(f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
-                                   f.Close()
-                               ElseIf Now > deadline Then
-                                   f.Close()
-                               ElseIf busy.Add(f) Then
-                                   Seen.Add(f.GetType.Name)
-                                   ' Posted, so that a dialog it opens runs while this timer ticks on.
-                                   f.BeginInvoke(Sub()
-                                                     Handle(f)
-                                                     busy.Remove(f)
-                                                 End Sub)
-                               End If
-                           End Sub
-        t.Start()
-        Try
-            Action()
-        Finally
-            t.Stop()
-        End Try
+        WithDialogs(Action, Sub(f)
+                                If MessageText(f) IsNot Nothing Then
+                                    Seen.Add(MessageText(f))
+                                    f.Close()
+                                Else
+                                    Seen.Add(f.GetType.Name)
+                                    Handle(f)
+                                End If
+                            End Sub)
     End Sub
 
     ''' <summary>A host logged on as the administrator, with the admin plug-in loaded as the host loads it.</summary>

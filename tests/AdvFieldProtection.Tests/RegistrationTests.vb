@@ -18,7 +18,7 @@ Public Class RegistrationTests
     Public Sub TrialInsideItsDaysRefusesWrongCodesAndOpensTheWindow()
         Dim app As ActApplication = StartAdmin()
         Dim seen As New List(Of String)
-        Drive(Sub() ToolsCommand(app).PerformClick(),
+        WithDialogs(Sub() ToolsCommand(app).PerformClick(),
               Sub(f As Form)
                   seen.Add(Describe(f))
                   If TypeOf f Is AFP.FormTrial Then
@@ -60,7 +60,7 @@ Public Class RegistrationTests
         Dim seen As New List(Of String)
         Dim checked As Boolean = True
         Try
-            Drive(Sub()
+            WithDialogs(Sub()
                       checked = AFP.FenmelixRegistrationInfo.RegistrationCheckingProcess(AFP.Plugin.ExpReg, app, AFP.Plugin.cAppName, AFP.Plugin.cAppVersion, AFP.Plugin.cAppKey, Plugin.cSoftwareCode, Plugin.cTrialDays)
                       ToolsCommand(app).PerformClick()
                   End Sub,
@@ -125,36 +125,8 @@ Public Class RegistrationTests
     Private Function Describe(ByVal f As Form) As String
         Dim shown As String = ""
         If TypeOf f Is AFP.FormTrial Then shown = CType(f, AFP.FormTrial).lblMessage.Text
-        Dim msg As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-        If msg IsNot Nothing Then shown = CStr(msg.GetValue(f))
+        If MessageText(f) IsNot Nothing Then shown = MessageText(f)
         Return f.GetType.Name & ": " & shown
     End Function
-
-    ''' <summary>
-    ''' Runs Start while a timer hands each newly topmost modal form to Act, from the message loop
-    ''' so that a dialog Act opens does not hold up the timer. After 20 s the forms are closed.
-    ''' </summary>
-    Private Sub Drive(ByVal Start As System.Action, ByVal Act As System.Action(Of Form))
-        Dim timer As New Timer With {.Interval = 100}
-        Dim deadline As Date = Now.AddSeconds(20)
-        Dim handled As Form = Nothing
-        AddHandler timer.Tick, Sub()
-                                   Dim top As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
-                                   If top Is Nothing Then Return
-                                   If Now > deadline Then
-                                       top.Close()
-                                   ElseIf top IsNot handled Then
-                                       handled = top
-                                       top.BeginInvoke(Sub() Act(top))
-                                   End If
-                               End Sub
-        timer.Start()
-        Try
-            Start()
-        Finally
-            timer.Stop()
-        End Try
-        Assert.True(Now <= deadline, "The dialogs did not finish in time.")
-    End Sub
 
 End Class

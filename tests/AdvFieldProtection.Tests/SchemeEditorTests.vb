@@ -162,28 +162,6 @@ Public Class SchemeEditorTests
                     End Sub)
     End Sub
 
-    ''' <summary>
-    ''' Runs Run while a timer hands each new modal dialog (message boxes included) to Handle; a
-    ''' dialog still open after about ten seconds is closed.
-    ''' </summary>
-    Private Sub WithDialogs(ByVal Run As Action, ByVal Handle As Action(Of Form))
-        Dim seen As New HashSet(Of Form), ticks As Integer
-        Using t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   ticks += 1
-                                   Dim top As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal)
-                                   If top Is Nothing Then Return
-                                   If ticks > 100 Then
-                                       top.Close()
-                                   ElseIf seen.Add(top) Then
-                                       top.BeginInvoke(Handle, top) ' a busy Tick does not fire again
-                                   End If
-                               End Sub
-            t.Start()
-            Run()
-        End Using
-    End Sub
-
     ''' <summary>Answers a message box Yes, or OK where it has no Yes.</summary>
     Private Sub Answer(ByVal f As Form)
         Dim buttons = f.Controls.OfType(Of Button)()

@@ -130,4 +130,37 @@ Public Module TestHost
     Public Const Miller As String = "bbbbbbbb-0000-0000-0000-000000000001"
     Public Const Fair As String = "cccccccc-0000-0000-0000-000000000001"
 
+    ''' <summary>
+    ''' Runs Run, which opens modal dialogs, while a timer hands each shown dialog to Handle. The
+    ''' call is posted, so that a dialog Handle opens gets its turn too (a busy Tick does not fire
+    ''' again); a dialog that Handle leaves open is handed over again. After 20 s the dialogs close.
+    ''' </summary>
+    Public Sub WithDialogs(ByVal Run As System.Action, ByVal Handle As Action(Of Form))
+        Dim deadline As Date = Now.AddSeconds(20)
+        Dim busy As New HashSet(Of Form)
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   Dim f As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal AndAlso x.Visible)
+                                   If f Is Nothing Then Return
+                                   If Now > deadline Then
+                                       f.Close()
+                                   ElseIf busy.Add(f) Then
+                                       f.BeginInvoke(Sub()
+                                                         Handle(f)
+                                                         busy.Remove(f)
+                                                     End Sub)
+                                   End If
+                               End Sub
+            t.Start()
+            Run()
+        End Using
+        Assert.True(Now <= deadline, "The dialogs did not finish in time.")
+    End Sub
+
+    ''' <summary>The text of a message box (a form of Mono's own), Nothing for any other form.</summary>
+    Public Function MessageText(ByVal f As Form) As String
+        Dim text As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Return If(text Is Nothing, Nothing, CStr(text.GetValue(f)))
+    End Function
+
 End Module
