@@ -264,6 +264,25 @@ Namespace Act.Framework.MutableEntities
         End Function
     End Class
 
+    ''' <summary>The records of one kind and their field descriptors.</summary>
+    Public MustInherit Class EntityManager(Of TField As Database.FieldDescriptor)
+        Protected ReadOnly Fw As ActFramework
+        Private ReadOnly _Type As RecordType
+        Friend ReadOnly Records As New List(Of MutableEntity)
+
+        Friend Sub New(ByVal Fw As ActFramework, ByVal Type As RecordType)
+            Me.Fw = Fw : _Type = Type
+        End Sub
+
+        Public Function GetFieldDescriptor(ByVal Name As String, ByVal ByDisplayName As Boolean) As TField
+            Return CType(CObj(Fw.Fields.Find(_Type, Name, ByDisplayName)), TField)
+        End Function
+
+        Protected Function FieldDescriptors() As TField()
+            Return Fw.Fields.GetFields(_Type).Cast(Of TField).ToArray
+        End Function
+    End Class
+
 End Namespace
 
 Namespace Act.Framework.Contacts
@@ -287,16 +306,15 @@ Namespace Act.Framework.Contacts
     End Class
 
     Public Class ContactManager
-        Private ReadOnly _Fw As ActFramework
-        Friend ReadOnly Records As New List(Of MutableEntities.MutableEntity)
+        Inherits MutableEntities.EntityManager(Of ContactFieldDescriptor)
 
         Friend Sub New(ByVal Fw As ActFramework)
-            _Fw = Fw
+            MyBase.New(Fw, RecordType.Contact)
         End Sub
 
         ''' <summary>The current user's own contact record, which carries the user's ID.</summary>
         Public Function GetMyRecord() As Contact
-            Return CType(Records.Find(Function(c) c.ID = _Fw.CurrentUser.ID), Contact)
+            Return CType(Records.Find(Function(c) c.ID = Fw.CurrentUser.ID), Contact)
         End Function
 
         Public Function GetContactsByID(ByVal SortCriteria As Object, ByVal IDs As Guid()) As Contact()
@@ -304,15 +322,11 @@ Namespace Act.Framework.Contacts
         End Function
 
         Public Function GetContactFieldDescriptor(ByVal Name As String) As ContactFieldDescriptor
-            Return CType(_Fw.Fields.Find(RecordType.Contact, Name, False), ContactFieldDescriptor)
-        End Function
-
-        Public Function GetFieldDescriptor(ByVal Name As String, ByVal ByDisplayName As Boolean) As ContactFieldDescriptor
-            Return CType(_Fw.Fields.Find(RecordType.Contact, Name, ByDisplayName), ContactFieldDescriptor)
+            Return GetFieldDescriptor(Name, False)
         End Function
 
         Public Function GetContactFieldDescriptors() As ContactFieldDescriptor()
-            Return _Fw.Fields.GetFields(RecordType.Contact).ConvertAll(Function(f) CType(f, ContactFieldDescriptor)).ToArray
+            Return FieldDescriptors()
         End Function
     End Class
 
@@ -334,23 +348,18 @@ Namespace Act.Framework.Companies
     End Class
 
     Public Class CompanyManager
-        Private ReadOnly _Fw As ActFramework
-        Friend ReadOnly Records As New List(Of MutableEntities.MutableEntity)
+        Inherits MutableEntities.EntityManager(Of CompanyFieldDescriptor)
 
         Friend Sub New(ByVal Fw As ActFramework)
-            _Fw = Fw
+            MyBase.New(Fw, RecordType.Company)
         End Sub
 
         Public Function GetCompanyFieldDescriptor(ByVal Name As String) As CompanyFieldDescriptor
-            Return CType(_Fw.Fields.Find(RecordType.Company, Name, False), CompanyFieldDescriptor)
-        End Function
-
-        Public Function GetFieldDescriptor(ByVal Name As String, ByVal ByDisplayName As Boolean) As CompanyFieldDescriptor
-            Return CType(_Fw.Fields.Find(RecordType.Company, Name, ByDisplayName), CompanyFieldDescriptor)
+            Return GetFieldDescriptor(Name, False)
         End Function
 
         Public Function GetCompanyFieldDescriptors() As CompanyFieldDescriptor()
-            Return _Fw.Fields.GetFields(RecordType.Company).ConvertAll(Function(f) CType(f, CompanyFieldDescriptor)).ToArray
+            Return FieldDescriptors()
         End Function
     End Class
 
@@ -372,23 +381,18 @@ Namespace Act.Framework.Groups
     End Class
 
     Public Class GroupManager
-        Private ReadOnly _Fw As ActFramework
-        Friend ReadOnly Records As New List(Of MutableEntities.MutableEntity)
+        Inherits MutableEntities.EntityManager(Of GroupFieldDescriptor)
 
         Friend Sub New(ByVal Fw As ActFramework)
-            _Fw = Fw
+            MyBase.New(Fw, RecordType.Group)
         End Sub
 
         Public Function GetGroupFieldDescriptor(ByVal Name As String) As GroupFieldDescriptor
-            Return CType(_Fw.Fields.Find(RecordType.Group, Name, False), GroupFieldDescriptor)
-        End Function
-
-        Public Function GetFieldDescriptor(ByVal Name As String, ByVal ByDisplayName As Boolean) As GroupFieldDescriptor
-            Return CType(_Fw.Fields.Find(RecordType.Group, Name, ByDisplayName), GroupFieldDescriptor)
+            Return GetFieldDescriptor(Name, False)
         End Function
 
         Public Function GetGroupFieldDescriptors() As GroupFieldDescriptor()
-            Return _Fw.Fields.GetFields(RecordType.Group).ConvertAll(Function(f) CType(f, GroupFieldDescriptor)).ToArray
+            Return FieldDescriptors()
         End Function
     End Class
 
