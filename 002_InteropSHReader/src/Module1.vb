@@ -206,8 +206,8 @@ Module Module1
                     End If
                 End If
 
-                ' A missing data file only sets bLockIt above. It is acted on here, after the
-                ' password and count checks, returning True with the protection lists still empty.
+                ' bLockIt is never reset, so a lock from an earlier logon in this session is acted
+                ' on here, after the password and count checks, with the protection lists empty.
                 If bLockIt Then
                     Return True
                 End If
