@@ -139,28 +139,38 @@ Public Class FenmelixRegistrationInfo
     ''' </summary>
     Public Shared Sub DisplayHelpScreen(ByRef ExpReg As FenmelixRegistrationInfo, ByVal AppName As String, appVersion As String, AppKey As String, AppCode As Integer)
 
-        Dim regKey As RegistryKey
-
-
         If Not ExpReg Is Nothing Then
             Dim HelpScreen As New FormAboutReg(AppName, appVersion, ExpReg)
             If HelpScreen.ShowDialog = Windows.Forms.DialogResult.OK Then
-
-                If ExpReg.Registered Then
-                    MessageBox.Show("Congratulations. You are now registered." & vbCrLf & "Please restart the program and enjoy it!")
-                    ' The code is stored under the current user's hive, with the username as the
-                    ' value name, so each login keeps its own code. RegistrationCheckingProcess
-                    ' reads it back from the same key.
-                    regKey = Registry.CurrentUser.CreateSubKey(AppKey & "\Registration")
-                    regKey.SetValue(ExpReg.Username, ExpReg.RegCode)
-                Else
-                    MessageBox.Show("The registration number entered is not valid for your current username.")
-                End If
+                RegisterCode(ExpReg, AppKey)
             End If
         End If
 
 
     End Sub
+
+    ''' <summary>
+    ''' Judges the code in ExpReg: a valid one is stored and welcomed, a wrong one refused. True
+    ''' when it is valid.
+    ''' </summary>
+    Friend Shared Function RegisterCode(ByRef ExpReg As FenmelixRegistrationInfo, AppKey As String) As Boolean
+
+        Dim regKey As RegistryKey
+
+        If ExpReg.Registered Then
+            MessageBox.Show("Congratulations. You are now registered." & vbCrLf & "Please restart the program and enjoy it!")
+            ' The code is stored under the current user's hive, with the username as the
+            ' value name, so each login keeps its own code. RegistrationCheckingProcess
+            ' reads it back from the same key.
+            regKey = Registry.CurrentUser.CreateSubKey(AppKey & "\Registration")
+            regKey.SetValue(ExpReg.Username, ExpReg.RegCode)
+            Return True
+        Else
+            MessageBox.Show("The registration number entered is not valid for your current username.")
+            Return False
+        End If
+
+    End Function
 
     ''' <summary>
     ''' Main Registration Process

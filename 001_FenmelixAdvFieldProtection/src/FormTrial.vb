@@ -1,5 +1,3 @@
-Imports Microsoft.Win32
-
 ''' <summary>
 ''' Shown to an unregistered copy. Counts the trial with clsLock and lets the user register,
 ''' continue while days are left, or close. Only Register (with a valid code) and Continue
@@ -54,15 +52,11 @@ Public Class FormTrial
 
         m_ExpReg.RegCode = txtRegCode.Text.Trim
 
-        If m_ExpReg.Registered Then
-            ' Stored exactly as FenmelixRegistrationInfo.DisplayHelpScreen does.
-            Dim regKey As RegistryKey = Registry.CurrentUser.CreateSubKey(m_sAppKey & "\Registration")
-            regKey.SetValue(m_ExpReg.Username, m_ExpReg.RegCode)
-            MessageBox.Show("Congratulations. You are now registered." & vbCrLf & "Please restart the program and enjoy it!")
+        ' Judged and stored as the about screen does.
+        If FenmelixRegistrationInfo.RegisterCode(m_ExpReg, m_sAppKey) Then
             Me.DialogResult = DialogResult.OK
             Me.Close()
         Else
-            MessageBox.Show("The registration number entered is not valid for your current username.")
             txtRegCode.Focus()
         End If
 
