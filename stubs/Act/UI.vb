@@ -229,6 +229,8 @@ Namespace Act.UI
             SaveCurrent()
             RaiseEvent BeforeLogoff(Me, EventArgs.Empty)
             ActFramework.CurrentUser = Nothing
+            ' The views close with the session; the next logon loads their layouts afresh.
+            _ViewHost.Controls.Clear() : _Views.Clear()
             _Loaded.Clear()
             _CurrentViewName = Nothing
             _CurrentView = Nothing

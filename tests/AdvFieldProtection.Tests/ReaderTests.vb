@@ -20,7 +20,7 @@ Public Class ReaderTests
     <Fact>
     Public Sub FullyProtectedContactFieldIsDisabledAndOthersStayEnabled()
         PrepareAddOn("pw", NewScheme("TBL_CONTACT.PHONE", "TBL_CONTACT.NOTES", "TBL_CONTACT.VIP", "TBL_CONTACT.RECORDMANAGER"), Anna)
-        Dim app As ActApplication = StartHost()
+        Dim app As ActApplication = StartHost({"contact|" & Admin & "|" & Admin & "|TBL_CONTACT.FULLNAME=Ada Admin"})
         app.Logon("anna")
 
         Assert.False(Find(app, "TBL_CONTACT.PHONE").Enabled)
@@ -30,6 +30,10 @@ Public Class ReaderTests
         Assert.False(Find(app, "TBL_CONTACT.VIP").Visible)
         Assert.True(CType(Plugin.arrContactCheckBoxes(0), PictureBox).Visible)
         Assert.False(Find(app, "Record Manager").Visible)
+
+        ' The next user (with a record of his own, but no scheme) gets the layout afresh.
+        app.Logon("admin")
+        Assert.False(CType(Find(app, "TBL_CONTACT.NOTES"), TextBox).ReadOnly)
     End Sub
 
     <Fact>
