@@ -330,12 +330,6 @@ Public Class Plugin
 
 		Log.Write("CurrentContactRecordChanged " & bSkip)
 
-		' When the displayed contact has the current user's ID, nothing is recalculated and the
-		' controls keep their previous state.
-		If ACTAPP.ApplicationState.CurrentContact.ID.ToString = ACTAPP.ActFramework.CurrentUser.ID.ToString Then
-
-		Else
-
 			If bMyRecord = True Then
 
 				If ACTAPP.CurrentViewName.IndexOf("ContactDetail") > -1 Then
@@ -462,8 +456,6 @@ Public Class Plugin
 				End If
 
 			End If
-
-		End If
 
     End Sub
 

@@ -199,17 +199,26 @@ Public Class ReaderTests
 
     <Fact>
     Public Sub MyRecordNameAndAddressAreLocked()
-        PrepareAddOn("pw", NewScheme("TBL_CONTACT.PHONE"), Anna)
+        Dim s As New Scheme
+        s.Init.Add("TBL_CONTACT.PHONE")
+        PrepareAddOn("pw", s, Anna)
         File.WriteAllText(AddOnFile("MyRecord.txt"), "")
         Dim app As ActApplication = StartHost()
+        Record(app, RecordType.Contact, Anna).Values("TBL_CONTACT.PHONE") = "555-0100"
         app.Logon("anna")
 
         For Each f As String In {"TBL_CONTACT.FULLNAME", "TBL_CONTACT.COMPANYNAME", "TBL_CONTACT.BUSINESS_LINE1", "TBL_CONTACT.BUSINESS_POSTALCODE", "btnFindFULLNAME"}
             Assert.False(Find(app, f).Enabled, f)
         Next
-        ShowRecord(app, RecordType.Contact, John)
+        ShowRecord(app, RecordType.Contact, Eva)
         Assert.True(Find(app, "TBL_CONTACT.FULLNAME").Enabled)
         Assert.True(Find(app, "btnFindCOMPANYNAME").Enabled)
+        Assert.True(Find(app, "TBL_CONTACT.PHONE").Enabled)
+        ' Back on her own record, it is judged again: locked, and her phone is locked too.
+        ShowRecord(app, RecordType.Contact, Anna)
+        Assert.False(Find(app, "TBL_CONTACT.FULLNAME").Enabled)
+        Assert.False(Find(app, "TBL_CONTACT.BUSINESS_LINE1").Enabled)
+        Assert.False(Find(app, "TBL_CONTACT.PHONE").Enabled)
     End Sub
 
     <Fact>
