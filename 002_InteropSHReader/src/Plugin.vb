@@ -557,7 +557,7 @@ Public Class Plugin
 
 				' Same rule as for contacts: an empty value or a case-insensitive substring of the
 				' username unlocks the record.
-				Protect((CompanylogonMatchValue.ToLower.IndexOf(ExpReg.Username.ToLower) > -1) Or (CompanylogonMatchValue = ""))
+				Protect((CompanylogonMatchValue = "") OrElse (CompanylogonMatchValue.ToLower.IndexOf(ExpReg.Username.ToLower) > -1))
 
 			Else
                 Protect(sCurrentUserName = ACTAPP.ApplicationState.CurrentCompany.RecordManager)
@@ -665,7 +665,7 @@ Public Class Plugin
 
 				Dim GrouplogonMatchValue = CType(LogonMatchFieldGroup.GetValue(ACTAPP.ApplicationState.CurrentGroup), String)
 
-				Protect((GrouplogonMatchValue.ToLower.IndexOf(ExpReg.Username.ToLower) > -1) Or (GrouplogonMatchValue = ""))
+				Protect((GrouplogonMatchValue = "") OrElse (GrouplogonMatchValue.ToLower.IndexOf(ExpReg.Username.ToLower) > -1))
 
 			Else
                 Protect(sCurrentUserName = ACTAPP.ApplicationState.CurrentGroup.RecordManager)

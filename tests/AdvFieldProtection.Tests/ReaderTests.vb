@@ -163,6 +163,29 @@ Public Class ReaderTests
     End Sub
 
     <Fact>
+    Public Sub LogonMatchOnCompaniesAndGroupsLetsAnEmptyFieldEdit()
+        Dim s As Scheme = NewScheme("TBL_COMPANY.NAME", "TBL_GROUP.NAME")
+        s.RecordMgrFull = True
+        PrepareAddOn("pw", s, Anna)
+        File.WriteAllLines(AddOnFile("LogonMatch.txt"), {"[Fields]", "Contact=Sales rep", "Company=Sales rep", "Group=Sales rep"})
+        Dim app As ActApplication = StartHost()
+        app.Logon("anna")
+
+        ' Miller Tools and the Fair name bert; Novak Foods' field is emptied, the Newsletter's is.
+        Record(app, RecordType.Company, "bbbbbbbb-0000-0000-0000-000000000002").Values.Remove("TBL_COMPANY.SALESREP")
+        app.UICompanyManager.ShowDetailView()
+        ShowRecord(app, RecordType.Company, Miller)
+        Assert.False(Find(app, "TBL_COMPANY.NAME").Enabled)
+        ShowRecord(app, RecordType.Company, "bbbbbbbb-0000-0000-0000-000000000002")
+        Assert.True(Find(app, "TBL_COMPANY.NAME").Enabled)
+        app.UIGroupManager.ShowDetailView()
+        ShowRecord(app, RecordType.Group, Fair)
+        Assert.False(Find(app, "TBL_GROUP.NAME").Enabled)
+        ShowRecord(app, RecordType.Group, "cccccccc-0000-0000-0000-000000000002")
+        Assert.True(Find(app, "TBL_GROUP.NAME").Enabled)
+    End Sub
+
+    <Fact>
     Public Sub SelderioLevelsDecideTheProtection()
         Dim s As Scheme = NewScheme("TBL_CONTACT.PHONE")
         s.Name = "Anna Sales"
