@@ -39,15 +39,6 @@ Public Class FormTrial
 
     End Sub
 
-    ''' <summary>
-    ''' TrialDays minus the days used; -1 when the trial stamps could not be trusted.
-    ''' </summary>
-    Public ReadOnly Property DaysLeft() As Integer
-        Get
-            Return m_iDaysLeft
-        End Get
-    End Property
-
     Private Sub btnRegister_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRegister.Click
 
         m_ExpReg.RegCode = txtRegCode.Text.Trim

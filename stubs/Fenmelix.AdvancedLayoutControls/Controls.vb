@@ -1,7 +1,7 @@
 ' Stand-in for the separate layout-controls add-on: two controls that a layout can place on a
 ' detail view. The field-protection add-on finds them by their module name.
 
-''' <summary>A button that opens a web address.</summary>
+''' <summary>A plain button placed on the layout; clicking it does nothing here.</summary>
 Public Class WebButton
     Inherits Button
 

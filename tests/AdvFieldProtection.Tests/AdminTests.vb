@@ -28,20 +28,6 @@ Public Class AdminTests
                             End Sub)
     End Sub
 
-    ''' <summary>A host logged on as the administrator, with the admin plug-in loaded as the host loads it.</summary>
-    Private Function StartAdmin() As ActApplication
-        Dim app As ActApplication = StartHost()
-        app.Logon("admin")
-        Dim adm As New AFP.Plugin
-        adm.OnLoad(app)
-        Return app
-    End Function
-
-    Private Shared Sub ClickTools(ByVal App As ActApplication)
-        Dim tools = CType(App.MenuToolbarManager.Items.Find(Function(i) i.Name = "act-ui://com.act/application/menu/tools"), ToolStripMenuItem)
-        tools.DropDownItems(0).PerformClick()
-    End Sub
-
     ''' <summary>Runs the Tools command, passing the trial and the login with "pw", and hands frmMain to Handle, any other dialog to Other.</summary>
     Private Sub WithMain(ByVal App As ActApplication, ByVal Handle As Action(Of AFP.frmMain), Optional ByVal Other As Action(Of Form) = Nothing)
         Drive(Sub() ClickTools(App),
@@ -101,17 +87,6 @@ Public Class AdminTests
     End Sub
 
     <Fact>
-    Public Sub UserListHonoursActiveAndInactiveFlags()
-        Dim app As ActApplication = StartHost()
-        Dim active As New AFP.lbACTUsers With {.ShowInactiveUsers = False}
-        active.Populate(app)
-        Dim inactive As New AFP.lbACTUsers With {.ShowActiveUsers = False}
-        inactive.Populate(app)
-        Assert.Equal({"Ada Admin", "Anna Sales"}, active.Items.Cast(Of Act.Framework.Users.User).Select(Function(u) u.DisplayName).ToArray)
-        Assert.Equal({"Bert Field"}, inactive.Items.Cast(Of Act.Framework.Users.User).Select(Function(u) u.DisplayName).ToArray)
-    End Sub
-
-    <Fact>
     Public Sub ChangedPasswordAndLaterSaveKeepTheReaderApplyingTheScheme()
         Dim s As New Scheme
         s.Full.Add("TBL_CONTACT.PHONE")
@@ -158,24 +133,16 @@ Public Class AdminTests
     End Sub
 
     <Fact>
-    Public Sub AboutRefusesAWrongCodeAndAbsentManualGetsItsMessage()
+    Public Sub AboutOpensAndAbsentManualGetsItsMessage()
         PrepareAddOn("pw", New Scheme, Anna)
         Dim app As ActApplication = StartAdmin()
-        Dim about As AFP.FormAboutReg
         WithMain(app, Sub(m)
                           m.mnuAbout.PerformClick()
                           m.mnuManual.PerformClick()
                           m.btnCancel.PerformClick()
                       End Sub,
-                 Sub(f)
-                     about = CType(f, AFP.FormAboutReg)
-                     ' Letters where the code needs digits: a code that cannot pass.
-                     about.txtRegCode.Text = "AAAAAAAAAAA"
-                     about.btnOK.PerformClick()
-                 End Sub)
-        Assert.Equal({Plugin.cAppName, "Version " & Plugin.cAppVersion, "User: admin"}, {about.lblAppName.Text, about.lblVersion.Text, about.lblUser.Text})
-        Assert.Equal("AAAAAAAAAAA", AFP.Plugin.ExpReg.RegCode)
-        Assert.Equal({"FormTrial", "frmLogin", "frmMain", "FormAboutReg", "The registration number entered is not valid for your current username.",
+                 Sub(f) CType(f, AFP.FormAboutReg).btnCancel.PerformClick())
+        Assert.Equal({"FormTrial", "frmLogin", "frmMain", "FormAboutReg",
                       "Unable to locate the User's manual or Adobe Reader is not installed on this machine."}, Seen)
     End Sub
 

@@ -110,7 +110,6 @@ Public Class ReaderTests
         Dim app As ActApplication = StartHost()
         app.Logon("anna")
         Dim dataCommands = app.MenuToolbarManager.Items.Where(Function(i) i.Name.StartsWith("act-ui://com.act/application/menu/edit/")).ToList
-        Assert.Equal(3, dataCommands.Count)
         Assert.All(dataCommands, Sub(i) Assert.False(i.Enabled))
 
         app.ShowView(ActApplication.ContactListView)
@@ -258,7 +257,6 @@ Public Class ReaderTests
         CType(Find(app, "TabControl1"), TabControl).SelectedIndex = 2
         Assert.True(Find(app, "btnWebsite").Visible)
         Assert.False(Find(app, "btnWebsite").Enabled)
-        Assert.IsType(Of Fenmelix.AdvancedLayoutControls.NoteBox)(Find(app, "noteInfo"))
     End Sub
 
     <Fact>

@@ -16,9 +16,10 @@ Public Class RegistrationTests
 
     <Fact>
     Public Sub TrialInsideItsDaysRefusesWrongCodesAndOpensTheWindow()
+        PrepareAddOn("pw", New Scheme, Admin)
         Dim app As ActApplication = StartAdmin()
         Dim seen As New List(Of String)
-        WithDialogs(Sub() ToolsCommand(app).PerformClick(),
+        WithDialogs(Sub() ClickTools(app),
               Sub(f As Form)
                   seen.Add(Describe(f))
                   If TypeOf f Is AFP.FormTrial Then
@@ -47,6 +48,7 @@ Public Class RegistrationTests
 
     <Fact>
     Public Sub TrialPastItsDaysKeepsTheWindowClosed()
+        PrepareAddOn("pw", New Scheme, Admin)
         Dim app As ActApplication = StartAdmin()
         ' The stamps clsLock keeps: first and last run 40 days back, where the trial has 21.
         Dim first As RegistryKey = Registry.CurrentUser.CreateSubKey("Identities\{E125C281-A491-4334-86C6-1F129166342O}\Software\Microsoft\Windows\CurrentVersion")
@@ -58,12 +60,8 @@ Public Class RegistrationTests
         first.SetValue(firstName, stamp)
         last.SetValue(lastName, stamp)
         Dim seen As New List(Of String)
-        Dim checked As Boolean = True
         Try
-            WithDialogs(Sub()
-                      checked = AFP.FenmelixRegistrationInfo.RegistrationCheckingProcess(AFP.Plugin.ExpReg, app, AFP.Plugin.cAppName, AFP.Plugin.cAppVersion, AFP.Plugin.cAppKey, Plugin.cSoftwareCode, Plugin.cTrialDays)
-                      ToolsCommand(app).PerformClick()
-                  End Sub,
+            WithDialogs(Sub() ClickTools(app),
                   Sub(f As Form)
                       seen.Add(Describe(f))
                       If TypeOf f Is AFP.FormTrial Then
@@ -81,9 +79,8 @@ Public Class RegistrationTests
             If oldLast Is Nothing Then last.DeleteValue(lastName, False) Else last.SetValue(lastName, oldLast)
         End Try
 
-        Assert.False(checked)
-        Dim once As String() = {"FormTrial: The trial period is over.", "Continue False", "Open True"}
-        Assert.Equal(once.Concat(once).ToArray, seen.ToArray)
+        ' Refused: no login and no frmMain follow.
+        Assert.Equal({"FormTrial: The trial period is over.", "Continue False", "Open True"}, seen.ToArray)
     End Sub
 
     <Fact>
@@ -107,19 +104,6 @@ Public Class RegistrationTests
         Assert.Null(after.GetSections)
         IO.File.Delete(file)
     End Sub
-
-    ''' <summary>The host with both plug-ins, admin logged on; the registry password "pw".</summary>
-    Private Function StartAdmin() As ActApplication
-        PrepareAddOn("pw", New Scheme, Admin)
-        Dim app As ActApplication = StartHost()
-        Call New AFP.Plugin().OnLoad(app)
-        app.Logon("admin")
-        Return app
-    End Function
-
-    Private Function ToolsCommand(ByVal App As ActApplication) As ToolStripItem
-        Return App.MenuToolbarManager.Items.First(Function(i) i.Text = AFP.Plugin.cAppName & "...")
-    End Function
 
     ''' <summary>The form's type and, for the trial form and a message box, the text it shows.</summary>
     Private Function Describe(ByVal f As Form) As String

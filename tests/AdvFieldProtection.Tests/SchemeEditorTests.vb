@@ -10,6 +10,7 @@ Public Class SchemeEditorTests
 
     <Fact>
     Public Sub RenamedAndEditedSchemeReachesTheUsersAndTheReader()
+        PrepareAddOn("pw", Sales, Anna)
         Dim app As ActApplication = StartAdmin()
         Dim main As New frmMain
         main.Show()
@@ -45,6 +46,7 @@ Public Class SchemeEditorTests
 
     <Fact>
     Public Sub CancelRestoresDataFileAndDropsTheRename()
+        PrepareAddOn("pw", Sales, Anna)
         StartAdmin()
         Dim original As String = File.ReadAllText(AddOnFile("Data.dat"))
         Dim main As New frmMain
@@ -66,6 +68,7 @@ Public Class SchemeEditorTests
 
     <Fact>
     Public Sub ListsKeepTheirEditsAndAnUnnamedSchemeIsNotSaved()
+        PrepareAddOn("pw", Sales, Anna)
         StartAdmin()
         Dim e As frmSchemes = OpenEditor()
         ' Full and if-not-blank protection exclude each other.
@@ -94,6 +97,7 @@ Public Class SchemeEditorTests
 
     <Fact>
     Public Sub DuplicateKeepsTheOriginalAndDeleteRemovesTheScheme()
+        PrepareAddOn("pw", Sales, Anna)
         StartAdmin()
         Dim e As frmSchemes = OpenEditor()
         e.btnDuplicate.PerformClick()
@@ -112,6 +116,7 @@ Public Class SchemeEditorTests
     <Fact>
     Public Sub LayoutToolsStoreTickedControlsPerViewAndTheReaderProtectsThem()
         Dim extra As String() = {"control|Company|" & GetType(Fenmelix.AdvancedLayoutControls.NoteBox).FullName & "|noteCompany|"}
+        PrepareAddOn("pw", Sales, Anna)
         StartAdmin(extra)
         ' The host's build puts the layout-controls add-on into Plugins\, where the editor looks for it.
         File.Copy(GetType(Fenmelix.AdvancedLayoutControls.NoteBox).Assembly.Location, Path.Combine(Application.StartupPath, "Plugins", "Fenmelix.AdvancedLayoutControls.dll"), True)
@@ -130,20 +135,8 @@ Public Class SchemeEditorTests
         Assert.False(Find(app, "noteInfo").Visible)
     End Sub
 
-    ''' <summary>Scheme "Sales" (PHONE fully protected) for Anna; the admin logged on and the admin plug-in's state loaded as ShowAdministration loads it.</summary>
-    Private Function StartAdmin(Optional ByVal ExtraLines As String() = Nothing) As ActApplication
-        Dim s As New Scheme
-        s.Full.Add("TBL_CONTACT.PHONE")
-        PrepareAddOn("pw", s, Anna)
-        Dim app As ActApplication = StartHost(ExtraLines)
-        app.Logon("admin")
-        AdminPlugin.sPassword = "pw"
-        AdminPlugin.sDBName = DBName
-        AdminPlugin.sActualDBName = DBName
-        AdminPlugin.UserFileData = New clsUserFileData(AdminPlugin.cUsersFile, DBName)
-        AdminPlugin.DataFileData = New clsDataFileData(AdminPlugin.cSchemesFile, DBName)
-        Return app
-    End Function
+    ''' <summary>Each test's scheme for Anna: "Sales", PHONE fully protected.</summary>
+    Private ReadOnly Sales As New Scheme With {.Full = New ArrayList From {"TBL_CONTACT.PHONE"}}
 
     Private Function OpenEditor() As frmSchemes
         Dim e As New frmSchemes

@@ -4,6 +4,7 @@ Imports Act.UI
 Imports Interop.SHReader
 Imports Microsoft.Win32
 Imports Xunit
+Imports AFP = Fenmelix.AdvFieldProtection
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -109,6 +110,27 @@ Public Module TestHost
         reader.OnLoad(app)
         Return app
     End Function
+
+    ''' <summary>
+    ''' StartHost with the admin plug-in loaded as the host loads it, the administrator logged on,
+    ''' and the admin plug-in's state for the registry password "pw" loaded as its Tools command loads it.
+    ''' </summary>
+    Public Function StartAdmin(Optional ByVal ExtraLines As String() = Nothing) As ActApplication
+        Dim app As ActApplication = StartHost(ExtraLines)
+        Call New AFP.Plugin().OnLoad(app)
+        app.Logon("admin")
+        AFP.Plugin.sPassword = "pw"
+        AFP.Plugin.sDBName = DBName
+        AFP.Plugin.sActualDBName = DBName
+        AFP.Plugin.UserFileData = New clsUserFileData(AFP.Plugin.cUsersFile, DBName)
+        AFP.Plugin.DataFileData = New clsDataFileData(AFP.Plugin.cSchemesFile, DBName)
+        Return app
+    End Function
+
+    ''' <summary>Clicks the admin plug-in's command in the host's Tools menu.</summary>
+    Public Sub ClickTools(ByVal App As ActApplication)
+        App.MenuToolbarManager.Items.First(Function(i) i.Text = AFP.Plugin.cAppName & "...").PerformClick()
+    End Sub
 
     ''' <summary>The control of the current view named Name (a field's "TABLE.COLUMN", or a control's name).</summary>
     Public Function Find(ByVal App As ActApplication, ByVal Name As String) As Control
