@@ -135,8 +135,6 @@ Namespace Act.UI
         Public ReadOnly Property Plugins As New List(Of IPlugin)
 
         Private ReadOnly _Views As New Dictionary(Of String, Control)
-        ''' <summary>The views whose layout has loaded since the logon.</summary>
-        Private ReadOnly _Loaded As New HashSet(Of String)
         Private ReadOnly _ViewHost As New Panel With {.Dock = DockStyle.Fill}
         Private ReadOnly _Status As New Label With {.Dock = DockStyle.Bottom, .Height = 20}
 
@@ -231,7 +229,6 @@ Namespace Act.UI
             ActFramework.CurrentUser = Nothing
             ' The views close with the session; the next logon loads their layouts afresh.
             _ViewHost.Controls.Clear() : _Views.Clear()
-            _Loaded.Clear()
             _CurrentViewName = Nothing
             _CurrentView = Nothing
             _Status.Text = "Logged off"
@@ -246,8 +243,8 @@ Namespace Act.UI
             If Name = _CurrentViewName Then Exit Sub
             SaveCurrent()
             Dim wasList As Boolean = (_CurrentViewName = ContactListView)
-            Dim first As Boolean = _Loaded.Add(Name)
-            If Not _Views.ContainsKey(Name) Then
+            Dim first As Boolean = Not _Views.ContainsKey(Name)
+            If first Then
                 Select Case Name
                     Case CompanyDetailView : _Views(Name) = New DetailView(Me, RecordType.Company)
                     Case GroupDetailView : _Views(Name) = New DetailView(Me, RecordType.Group)
