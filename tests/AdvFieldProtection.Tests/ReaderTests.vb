@@ -84,7 +84,7 @@ Public Class ReaderTests
         ' Group fields are judged by the group's own values.
         app.UIGroupManager.ShowDetailView()
         Assert.True(CType(Find(app, "TBL_GROUP.DESCRIPTION"), TextBox).ReadOnly)
-        ShowRecord(app, RecordType.Group, "cccccccc-0000-0000-0000-000000000002")
+        ShowRecord(app, RecordType.Group, Newsletter)
         Assert.False(CType(Find(app, "TBL_GROUP.DESCRIPTION"), TextBox).ReadOnly)
     End Sub
 
@@ -136,7 +136,7 @@ Public Class ReaderTests
         Assert.True(Find(app, "TBL_CONTACT.PHONE").Enabled)
         app.UICompanyManager.ShowDetailView()
         Assert.False(Find(app, "TBL_COMPANY.NAME").Enabled)
-        ShowRecord(app, RecordType.Company, "bbbbbbbb-0000-0000-0000-000000000002")
+        ShowRecord(app, RecordType.Company, Novak)
         Assert.True(Find(app, "TBL_COMPANY.NAME").Enabled)
     End Sub
 
@@ -170,17 +170,17 @@ Public Class ReaderTests
         Dim app As ActApplication = StartHost()
         app.Logon("anna")
 
-        ' Miller Tools and the Fair name bert; Novak Foods' field is emptied, the Newsletter's is.
-        Record(app, RecordType.Company, "bbbbbbbb-0000-0000-0000-000000000002").Values.Remove("TBL_COMPANY.SALESREP")
+        ' Miller Tools and the Fair name bert; Novak Foods' field is emptied, the Newsletter's is empty.
+        Record(app, RecordType.Company, Novak).Values.Remove("TBL_COMPANY.SALESREP")
         app.UICompanyManager.ShowDetailView()
         ShowRecord(app, RecordType.Company, Miller)
         Assert.False(Find(app, "TBL_COMPANY.NAME").Enabled)
-        ShowRecord(app, RecordType.Company, "bbbbbbbb-0000-0000-0000-000000000002")
+        ShowRecord(app, RecordType.Company, Novak)
         Assert.True(Find(app, "TBL_COMPANY.NAME").Enabled)
         app.UIGroupManager.ShowDetailView()
         ShowRecord(app, RecordType.Group, Fair)
         Assert.False(Find(app, "TBL_GROUP.NAME").Enabled)
-        ShowRecord(app, RecordType.Group, "cccccccc-0000-0000-0000-000000000002")
+        ShowRecord(app, RecordType.Group, Newsletter)
         Assert.True(Find(app, "TBL_GROUP.NAME").Enabled)
     End Sub
 

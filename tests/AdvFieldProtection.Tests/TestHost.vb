@@ -151,6 +151,8 @@ Public Module TestHost
     Public Const Eva As String = "aaaaaaaa-0000-0000-0000-000000000002"
     Public Const Miller As String = "bbbbbbbb-0000-0000-0000-000000000001"
     Public Const Fair As String = "cccccccc-0000-0000-0000-000000000001"
+    Public Const Novak As String = "bbbbbbbb-0000-0000-0000-000000000002"
+    Public Const Newsletter As String = "cccccccc-0000-0000-0000-000000000002"
 
     ''' <summary>
     ''' Runs Run, which opens modal dialogs, while a timer hands each shown dialog to Handle. The
