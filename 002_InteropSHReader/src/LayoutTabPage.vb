@@ -48,6 +48,8 @@ Public Class LayoutTabPage
             Else
                 Throw New clsLayoutControlsException("Invalid Tab Name.")
             End If
+            ' No page of the current view has that text.
+            If _Tab Is Nothing Then Throw New clsLayoutControlsException("Invalid Tab Name.")
         End If
         _rType = rType
     End Sub
@@ -171,7 +173,7 @@ Public Class LayoutTabPage
             End If
         Next
 
-        If Not tabHeadings.Tag Is Nothing Then
+        If Not tabHeadings Is Nothing AndAlso Not tabHeadings.Tag Is Nothing Then
             ' Tag holds comma-separated virtual tab names, added after the real pages. Empty
             ' entries are skipped, so "A,,B" adds two pages.
             Dim arrL() As String = tabHeadings.Tag.ToString.Split(",")

@@ -109,8 +109,10 @@ Module Module1
         MasterDB = New FileInfoExt(ACTAPP.ActFramework.ActDatabase.DatabasePath)
         sDBName = MasterDB.CoreFileName
 
+        If Key IsNot Nothing Then Key.Close()
         Key = Registry.CurrentUser.CreateSubKey(cAppKey & "\Application")
         DatabaseFromRegistry = CStr(Key.GetValue(sDBName))
+        Key.Close()
 
         Log.Write("sDBName:" & sDBName)
         Log.Write("MasterDB:" & DatabaseFromRegistry)
@@ -125,6 +127,7 @@ Module Module1
         ' A missing value reads as "". With an empty password nothing is loaded and the function
         ' falls through returning False.
         sPassword = Crypto.DecryptString(CStr(Key.GetValue(cKeyPassword, "")))
+        Key.Close()
         Log.Write("sPassword:" & If(sPassword <> "", "****", ""))
         If sPassword <> "" Then
 
@@ -560,6 +563,7 @@ Module Module1
         'spin through each control in this ACT form.
 
         Dim sCurrentGroupView As String = ACTAPP.CurrentViewName
+        If sCurrentGroupView Is Nothing Then Exit Sub
 
         If sCurrentGroupView.IndexOf("ContactDetail") > -1 Then
             'loop through all of the "true/false" controls
@@ -670,7 +674,7 @@ Module Module1
                 'stored in the arraylist properly
             End Try
 
-        ElseIf ACTAPP.CurrentViewName.IndexOf("Group") <> 0 Then
+        ElseIf sCurrentGroupView.IndexOf("GroupDetail") > -1 Then
 
             Dim iCtrl As Integer
             Dim groupCbo As GroupComboBox
@@ -927,7 +931,7 @@ Module Module1
             Dim SuperiorTo As Integer = -1
 
             For i = 0 To arrPosition.Count - 1
-                iIndexes(i) = GetSmallestPosition(arrPosition, SuperiorTo)
+                iIndexes(i) = GetSmallestPosition(arrPosition, SuperiorTo, If(i = 0, -1, iIndexes(i - 1)))
                 SuperiorTo = CInt(arrPosition(iIndexes(i)))
             Next
             Return iIndexes
@@ -935,17 +939,18 @@ Module Module1
     End Function
 
     ''' <summary>
-    ''' Finds the index of the smallest value strictly greater than SuperiorTo. If no value is
-    ''' greater, index 0 is returned.
+    ''' Finds the index of the smallest value greater than SuperiorTo, or equal to it at an index
+    ''' past AfterIndex, so that equal positions (pages of different tab controls) each get their
+    ''' turn. If no value is left, index 0 is returned.
     ''' </summary>
-    Private Function GetSmallestPosition(ByVal arr As ArrayList, ByRef SuperiorTo As Integer) As Integer
+    Private Function GetSmallestPosition(ByVal arr As ArrayList, ByRef SuperiorTo As Integer, ByVal AfterIndex As Integer) As Integer
         If (Not arr Is Nothing) Then
             Dim i As Integer
             Dim Smallest As Integer = -1
             Dim iIndex As Integer
 
             For i = 0 To arr.Count - 1
-                If arr(i) > SuperiorTo Then
+                If arr(i) > SuperiorTo OrElse (arr(i) = SuperiorTo AndAlso i > AfterIndex) Then
                     If Smallest = -1 Then
                         Smallest = CInt(arr(i))
                         iIndex = i

@@ -76,7 +76,7 @@ Public Class Plugin
 
 	''' <summary>
 	''' Logon matching replaces the record manager comparison only in the non-Selderio branches of
-	''' the record-change handlers.
+	''' the record-change handlers, and only for the record types whose match field was found.
 	''' </summary>
 	Public Shared logonMatchInsteadOfRecordManager As Boolean
 	Public Shared LogonMatchFieldContact As Act.Framework.Contacts.ContactFieldDescriptor
@@ -435,7 +435,7 @@ Public Class Plugin
 
 			Else
 
-				If logonMatchInsteadOfRecordManager Then
+				If logonMatchInsteadOfRecordManager AndAlso LogonMatchFieldContact IsNot Nothing Then
 
 					Dim ContictLogonMatchValue = CType(LogonMatchFieldContact.GetValue(ACTAPP.ApplicationState.CurrentContact), String)
 
@@ -552,7 +552,7 @@ Public Class Plugin
 			End If
 
 		Else
-			If logonMatchInsteadOfRecordManager Then
+			If logonMatchInsteadOfRecordManager AndAlso LogonMatchFieldCompany IsNot Nothing Then
 				Dim CompanylogonMatchValue = CType(LogonMatchFieldCompany.GetValue(ACTAPP.ApplicationState.CurrentCompany), String)
 
 				' Same rule as for contacts: an empty value or a case-insensitive substring of the
@@ -661,7 +661,7 @@ Public Class Plugin
 
 		Else
 
-			If logonMatchInsteadOfRecordManager Then
+			If logonMatchInsteadOfRecordManager AndAlso LogonMatchFieldGroup IsNot Nothing Then
 
 				Dim GrouplogonMatchValue = CType(LogonMatchFieldGroup.GetValue(ACTAPP.ApplicationState.CurrentGroup), String)
 
@@ -718,7 +718,9 @@ Public Class Plugin
 
 			End Select
 
-			If oEntity.isNew Then
+			If oEntity Is Nothing Then
+				' No detail view (the contact list, for one): no init field to judge.
+			ElseIf oEntity.isNew Then
 				ProtectInitFields(Action.Enable, arrFieldsToInitProtect)
 
 			Else
@@ -751,6 +753,11 @@ Public Class Plugin
 
 
 	Public Sub ACTAPP_BeforeLogoff(ByVal Sender As Object, ByVal e As System.EventArgs)
+
+		' AfterLogon attaches these again for the next user.
+		RemoveHandler ACTAPP.CurrentViewChanged, AddressOf ACTAPP_CurrentViewChanged
+		RemoveHandler ACTAPP.ApplicationState.LayoutLoaded, AddressOf ACTAPP_LayoutChanged
+		RemoveHandler ACTAPP.ViewLoaded, AddressOf ACTAPP_ViewLoaded
 
 	End Sub
 
@@ -791,7 +798,7 @@ Public Class Plugin
 
 	''' <summary>
 	''' Reads key Contact in section [Fields]. If the key is missing or empty, no Return runs and
-	''' the function yields Nothing.
+	''' the function yields Nothing, and the record manager decides for contacts.
 	''' </summary>
 	Private Function GetLogonMatchFieldContact(ByVal FileName As String) As Act.Framework.Contacts.ContactFieldDescriptor
 

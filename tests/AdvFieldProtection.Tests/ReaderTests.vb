@@ -81,6 +81,12 @@ Public Class ReaderTests
         Assert.False(Find(app, "TBL_CONTACT.PHONE").Enabled)
         Assert.True(Find(app, "TBL_CONTACT.BUSINESS_LINE1").Enabled)
 
+        ' On the contact list there is no field to judge; back on the detail view the record is.
+        app.ShowView(ActApplication.ContactListView)
+        ShowRecord(app, RecordType.Contact, John)
+        app.UIContactManager.ShowDetailView()
+        Assert.False(Find(app, "TBL_CONTACT.PHONE").Enabled)
+
         ' Group fields are judged by the group's own values.
         app.UIGroupManager.ShowDetailView()
         Assert.True(CType(Find(app, "TBL_GROUP.DESCRIPTION"), TextBox).ReadOnly)
@@ -91,15 +97,24 @@ Public Class ReaderTests
     <Fact>
     Public Sub HiddenTabsComeBackInPlaceWhenProtectionLifts()
         Dim s As New Scheme With {.RecordMgrTab = True}
-        s.Tabs.AddRange({"Contact.User", "Contact.Business"})
+        s.Tabs.AddRange({"Contact.User", "Contact.Business", "Contact.Personal", "Contact.Extra", "Contact.Second"})
         PrepareAddOn("pw", s, Anna)
         Dim app As ActApplication = StartHost()
+        ' A second tab control of the layout, whose pages have the same positions as Business and Personal.
+        Dim more As New TabControl With {.Name = "TabControl2"}
+        more.TabPages.AddRange({New TabPage("Extra"), New TabPage("Second")})
+        AddHandler app.ViewLoaded, Sub() Find(app, "PanelDetail").Controls.Add(more)
         app.Logon("anna")
 
         ShowRecord(app, RecordType.Contact, John)
-        Assert.Equal({"Personal"}, Tabs(app))
+        Assert.Empty(Tabs(app))
+        Assert.Empty(more.TabPages)
+        ' A tab name the view does not have is refused; with no page left, the view lists none.
+        Assert.Throws(Of clsLayoutControlsException)(Function() New LayoutTabPage("Contact.Nowhere", RecordType.Contact))
+        Assert.Empty(LayoutTabPage.GetTabPages(RecordType.Contact))
         ShowRecord(app, RecordType.Contact, Eva)
         Assert.Equal({"Business", "Personal", "User"}, Tabs(app))
+        Assert.Equal({"Extra", "Second"}, more.TabPages.Cast(Of TabPage).Select(Function(p) p.Text).ToArray)
     End Sub
 
     <Fact>
@@ -163,12 +178,18 @@ Public Class ReaderTests
 
     <Fact>
     Public Sub LogonMatchOnCompaniesAndGroupsLetsAnEmptyFieldEdit()
-        Dim s As Scheme = NewScheme("TBL_COMPANY.NAME", "TBL_GROUP.NAME")
+        Dim s As Scheme = NewScheme("TBL_CONTACT.PHONE", "TBL_COMPANY.NAME", "TBL_GROUP.NAME")
         s.RecordMgrFull = True
         PrepareAddOn("pw", s, Anna)
-        File.WriteAllLines(AddOnFile("LogonMatch.txt"), {"[Fields]", "Contact=Sales rep", "Company=Sales rep", "Group=Sales rep"})
+        File.WriteAllLines(AddOnFile("LogonMatch.txt"), {"[Fields]", "Company=Sales rep", "Group=Sales rep"})
         Dim app As ActApplication = StartHost()
         app.Logon("anna")
+
+        ' With no contact match field, the record manager decides for contacts.
+        ShowRecord(app, RecordType.Contact, John)
+        Assert.False(Find(app, "TBL_CONTACT.PHONE").Enabled)
+        ShowRecord(app, RecordType.Contact, Eva)
+        Assert.True(Find(app, "TBL_CONTACT.PHONE").Enabled)
 
         ' Miller Tools and the Fair name bert; Novak Foods' field is emptied, the Newsletter's is empty.
         Record(app, RecordType.Company, Novak).Values.Remove("TBL_COMPANY.SALESREP")
