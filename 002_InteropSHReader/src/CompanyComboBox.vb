@@ -61,6 +61,11 @@ Public Class CompanyComboBox
         If UCase(narr(1)) = "HIERARCHY" Then
             Me._Field = Nothing
             Me._cbo = GetNavComboBox()
+            If _cbo IsNot Nothing Then
+                _origForeColor = If(_cbo.ForeColor, Nothing)
+                _OrigBackColor = If(_cbo.BackColor, Nothing)
+            End If
+            _FullProtect = FullProtect
         Else
 
             Try
@@ -72,15 +77,18 @@ Public Class CompanyComboBox
             Catch ex As Exception
                 ' If the descriptor lookup or the control scan throws, only the record manager
                 ' field falls back to a search by control type. For any other name the exception
-                ' is swallowed.
+                ' is thrown on.
                 If FieldName.ToUpper = "TBL_COMPANY.RECORDMANAGER" Then
                     clsScan.GetControlByType(_cbo, cControl, "CompanyRecordManagerSelector", "Record Manager")
+                    _FullProtect = FullProtect
                     ' Colours are captured only when the fallback search actually found a control.
                     If _cbo IsNot Nothing Then
                         _origForeColor = If(_cbo.ForeColor, Nothing)
                         _OrigBackColor = If(_cbo.BackColor, Nothing)
 
                     End If
+                Else
+                    Throw
                 End If
             End Try
         End If

@@ -123,6 +123,7 @@ Public Class ContactComboBox
                     If Not _cbo Is Nothing Then
                         _origForeColor = _cbo.ForeColor
                         _OrigBackColor = _cbo.BackColor
+                        _FullProtect = FullProtect
                     End If
                 ElseIf FieldName.ToUpper = "TBL_CONTACT.ACCESS" Then
                     clsScan.GetControlByType(_cbo, cControl, "ContactAccessorComposite", "Access")
@@ -131,6 +132,8 @@ Public Class ContactComboBox
                         _OrigBackColor = _cbo.BackColor
                         _FullProtect = FullProtect
                     End If
+                Else
+                    Throw
                 End If
             End Try
         End If
@@ -150,7 +153,8 @@ Public Class ContactComboBox
     Public Property Value() As Object
         Get
             ' Reads the stored value of the current contact, not the control text, so it can
-            ' differ from what the setter just wrote.
+            ' differ from what the setter just wrote. Itemized fields have no descriptor.
+            If _Field Is Nothing Then Return Nothing
             Return _Field.GetValue(ACTAPP.ApplicationState.CurrentContact)
         End Get
         Set(ByVal value As Object)
@@ -160,6 +164,7 @@ Public Class ContactComboBox
 
     Public ReadOnly Property Name() As String
         Get
+            If _Field Is Nothing Then Return Nothing
             Return _Field.Name
         End Get
     End Property
@@ -267,12 +272,12 @@ Public Class ContactComboBox
 
             'Special handling for company and contact names. Enable/Disable the find button next
             'to the field. This fixes customer problem 26527 and 33658.
-            If _Field.Name = cCompanyFieldName OrElse _Field.Name = cContactFieldName Then
+            If Name = cCompanyFieldName OrElse Name = cContactFieldName Then
                 ' The find button is matched by position: same Top, and Left two pixels past the
                 ' field's right edge. For example, a field at Left 100 with Width 200 matches a
                 ' button at Left 302. If no button sits there, the result is Nothing.
                 Dim sp As Button = GetSpecialButton()
-                sp.Enabled = value
+                If sp IsNot Nothing Then sp.Enabled = value
             End If
         End Set
     End Property

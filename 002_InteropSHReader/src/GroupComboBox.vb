@@ -108,14 +108,18 @@ Public Class GroupComboBox
                         _OrigBackColor = _cbo.BackColor
                         _FullProtect = FullProtect
                     End If
+                Else
+                    Throw
                 End If
             End Try
         End If
 
         ' Colours and FullProtect are set again here so every branch, including the hierarchy one,
-        ' ends with them set.
-        _origForeColor = _cbo.ForeColor
-        _OrigBackColor = _cbo.BackColor
+        ' ends with them set; the colours only where a control was found.
+        If Not _cbo Is Nothing Then
+            _origForeColor = _cbo.ForeColor
+            _OrigBackColor = _cbo.BackColor
+        End If
         _FullProtect = FullProtect
     End Sub
 

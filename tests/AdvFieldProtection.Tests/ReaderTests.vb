@@ -30,6 +30,8 @@ Public Class ReaderTests
         Assert.False(Find(app, "TBL_CONTACT.VIP").Visible)
         Assert.True(CType(Plugin.arrContactCheckBoxes(0), PictureBox).Visible)
         Assert.False(Find(app, "Record Manager").Visible)
+        ' The trace names no failure for the hidden record manager.
+        Assert.DoesNotContain("TBL_CONTACT.RECORDMANAGER: ", File.ReadAllText(AddOnFile("TraceReader.log")))
 
         ' The next user (with a record of his own, but no scheme) gets the layout afresh.
         app.Logon("admin")
@@ -241,6 +243,13 @@ Public Class ReaderTests
         Assert.False(Find(app, "TBL_CONTACT.FULLNAME").Enabled)
         Assert.False(Find(app, "TBL_CONTACT.BUSINESS_LINE1").Enabled)
         Assert.False(Find(app, "TBL_CONTACT.PHONE").Enabled)
+        ' A layout without the find button beside the name unlocks and locks the rest all the same.
+        Dim findButton As Control = Find(app, "btnFindFULLNAME")
+        findButton.Parent.Controls.Remove(findButton)
+        ShowRecord(app, RecordType.Contact, Eva)
+        Assert.True(Find(app, "TBL_CONTACT.BUSINESS_LINE1").Enabled)
+        ShowRecord(app, RecordType.Contact, Anna)
+        Assert.False(Find(app, "TBL_CONTACT.COMPANYNAME").Enabled)
     End Sub
 
     <Fact>
