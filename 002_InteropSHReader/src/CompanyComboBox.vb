@@ -135,6 +135,8 @@ Public Class CompanyComboBox
 
     Public Property Enabled() As Boolean
         Get
+            ' A disabled memo stays enabled but is read-only.
+            If _cbo.GetType().ToString() = "Act.Framework.ComponentModel.CompanyMemoControl" Then Return Not _cbo.ReadOnly
             Enabled = _cbo.Enabled
         End Get
         Set(ByVal value As Boolean)
@@ -144,9 +146,10 @@ Public Class CompanyComboBox
 
                     ' A checkbox is "disabled" by hiding it and placing a 13x13 static image of
                     ' its current checked state at the same spot. The image's Tag holds this
-                    ' wrapper, and the image is recorded in Plugin.arrCompanyCheckBoxes.
+                    ' wrapper, and the image is recorded in Plugin.arrCompanyCheckBoxes. An image
+                    ' that an earlier disable placed is used again.
                     Dim llc As Object = _cbo
-                    Dim pb As New PictureBox
+                    Dim pb As PictureBox = GetOverlay()
                     If llc.Checked Then
                         pb.Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.checked.gif"))
                     Else
@@ -157,7 +160,7 @@ Public Class CompanyComboBox
                     pb.Tag = Me
                     pb.Visible = True
                     pb.Location = _cbo.Location
-                    Plugin.arrCompanyCheckBoxes.Add(pb)
+                    If Not Plugin.arrCompanyCheckBoxes.Contains(pb) Then Plugin.arrCompanyCheckBoxes.Add(pb)
                     _cbo.visible = False
                     _cbo.Parent.Controls.Add(pb)
                     pb.BringToFront()
@@ -190,14 +193,14 @@ Public Class CompanyComboBox
 
                     ' A picture is frozen the same way: a disabled copy with the same image and
                     ' size covers the hidden original.
-                    Dim pb As New PictureBox
+                    Dim pb As PictureBox = GetOverlay()
                     pb.Enabled = False
                     pb.Image = _cbo.image
                     pb.Size = _cbo.size
                     pb.Tag = Me
                     pb.Visible = True
                     pb.Location = _cbo.Location
-                    Plugin.arrCompanyPictureBoxes.Add(pb)
+                    If Not Plugin.arrCompanyPictureBoxes.Contains(pb) Then Plugin.arrCompanyPictureBoxes.Add(pb)
                     _cbo.visible = False
                     _cbo.Parent.Controls.Add(pb)
                     pb.BringToFront()
@@ -282,6 +285,16 @@ Public Class CompanyComboBox
         ' The company descriptor is looked up by its "Table.Column" name.
         cfd = Plugin.ACTAPP.ActFramework.Companies.GetCompanyFieldDescriptor(Field.TableName & "." & Field.ColumnName)
         Convert = cfd
+    End Function
+
+    ''' <summary>
+    ''' The picture that an earlier disable placed over this field's control, or a new one.
+    ''' </summary>
+    Private Function GetOverlay() As PictureBox
+        For Each ctl As Control In _cbo.Parent.Controls
+            If TypeOf ctl Is PictureBox AndAlso TypeOf ctl.Tag Is CompanyComboBox AndAlso ctl.Tag.LayoutControl Is _cbo Then Return ctl
+        Next
+        GetOverlay = New PictureBox
     End Function
 
     Private Function GetCbo(ByVal Field As Act.Framework.Companies.CompanyFieldDescriptor) As Object

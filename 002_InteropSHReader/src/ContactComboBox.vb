@@ -201,6 +201,8 @@ Public Class ContactComboBox
     ''' To affect actual security, use SecuritySettings. </remarks>
     Public Property Enabled() As Boolean
         Get
+            ' A disabled memo stays enabled but is read-only.
+            If _cbo.GetType.ToString = "Act.Framework.ComponentModel.ContactMemoControl" Then Return Not _cbo.ReadOnly
             Return _cbo.Enabled
         End Get
         Set(ByVal value As Boolean)
@@ -209,9 +211,10 @@ Public Class ContactComboBox
                 If Not value Then
                     ' A disabled checkbox is hidden and covered by a 13x13 picture of its current
                     ' checked state. The picture is tagged with this wrapper and kept in
-                    ' Plugin.arrContactCheckBoxes so it can be found again by field name.
+                    ' Plugin.arrContactCheckBoxes so it can be found again by field name. A picture
+                    ' that an earlier disable placed is used again.
                     Dim _chk As Object = _cbo
-                    Dim pb As New PictureBox
+                    Dim pb As PictureBox = GetOverlay()
 
                     If _chk.Checked Then
                         pb.Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.checked.gif"))
@@ -222,7 +225,7 @@ Public Class ContactComboBox
                     pb.Tag = Me
                     pb.Visible = True
                     pb.Location = _cbo.Location
-                    Plugin.arrContactCheckBoxes.Add(pb)
+                    If Not Plugin.arrContactCheckBoxes.Contains(pb) Then Plugin.arrContactCheckBoxes.Add(pb)
                     _cbo.visible = False
                     _cbo.Parent.Controls.Add(pb)
                     pb.BringToFront()
@@ -244,14 +247,14 @@ Public Class ContactComboBox
                 End If
             ElseIf _cbo.GetType.ToString = "Act.Framework.ComponentModel.ContactPictureBox" Then
                 If Not value Then
-                    Dim pb As New PictureBox
+                    Dim pb As PictureBox = GetOverlay()
                     pb.Enabled = False
                     pb.Image = _cbo.image
                     pb.Size = _cbo.size
                     pb.Tag = Me
                     pb.Visible = True
                     pb.Location = _cbo.Location
-                    Plugin.arrContactPictureBoxes.Add(pb)
+                    If Not Plugin.arrContactPictureBoxes.Contains(pb) Then Plugin.arrContactPictureBoxes.Add(pb)
                     _cbo.visible = False
                     _cbo.Parent.Controls.Add(pb)
                     pb.BringToFront()
@@ -360,6 +363,16 @@ Public Class ContactComboBox
                 Exit For
             End If
         Next
+    End Function
+
+    ''' <summary>
+    ''' The picture that an earlier disable placed over this field's control, or a new one.
+    ''' </summary>
+    Private Function GetOverlay() As PictureBox
+        For Each c As Windows.Forms.Control In _cbo.Parent.Controls
+            If TypeOf c Is PictureBox AndAlso TypeOf c.Tag Is ContactComboBox AndAlso c.Tag.LayoutControl Is _cbo Then Return c
+        Next
+        Return New PictureBox
     End Function
 
     Private Function GetCbo(ByVal Field As ContactFieldDescriptor)

@@ -175,6 +175,8 @@ Public Class GroupComboBox
 
     Public Property Enabled() As Boolean
         Get
+            ' A disabled memo stays enabled but is read-only.
+            If _cbo.GetType.ToString = "Act.Framework.ComponentModel.GroupMemoControl" Then Return Not _cbo.ReadOnly
             Return _cbo.Enabled
         End Get
 
@@ -185,13 +187,13 @@ Public Class GroupComboBox
 
                 ' A disabled checkbox is hidden and covered by a 13x13 picture of its current
                 ' checked state, so it cannot be clicked. Tag = Me lets the picture be traced back
-                ' to this wrapper.
+                ' to this wrapper; a picture that an earlier disable placed is used again.
                 If IsEnabled = False Then
 
                     Dim c As Object
                     c = _cbo
 
-                    Dim pb As New PictureBox
+                    Dim pb As PictureBox = GetOverlay()
                     If c.Checked Then
                         pb.Image = System.Drawing.Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("Interop.SHReader.checked.gif"))
                     Else
@@ -203,7 +205,7 @@ Public Class GroupComboBox
                     pb.Visible = True
                     pb.Location = _cbo.Location
 
-                    arrGroupCheckBoxes.Add(pb)
+                    If Not arrGroupCheckBoxes.Contains(pb) Then arrGroupCheckBoxes.Add(pb)
 
                     _cbo.visible = False
                     ' Added to the same parent at the same location so it covers the hidden
@@ -241,7 +243,7 @@ Public Class GroupComboBox
                 If IsEnabled = False Then
 
                     ' The copy keeps the original's image and size and takes no input.
-                    Dim pb As New PictureBox
+                    Dim pb As PictureBox = GetOverlay()
                     pb.Enabled = False
                     pb.Image = _cbo.image
                     pb.Size = _cbo.size
@@ -249,7 +251,7 @@ Public Class GroupComboBox
                     pb.Visible = True
                     pb.Location = _cbo.Location
 
-                    arrGroupPictureBoxes.Add(pb)
+                    If Not arrGroupPictureBoxes.Contains(pb) Then arrGroupPictureBoxes.Add(pb)
 
                     _cbo.visible = False
                     _cbo.Parent.Controls.Add(pb)
@@ -343,6 +345,18 @@ Public Class GroupComboBox
             End If
         Next
 
+    End Function
+
+    ''' <summary>
+    ''' The picture that an earlier disable placed over this field's control, or a new one.
+    ''' </summary>
+    Private Function GetOverlay() As PictureBox
+        For Each ctl As Control In _cbo.Parent.Controls
+            If TypeOf ctl Is PictureBox AndAlso TypeOf ctl.Tag Is GroupComboBox AndAlso ctl.Tag.LayoutControl Is _cbo Then
+                Return ctl
+            End If
+        Next
+        Return New PictureBox
     End Function
 
     Private Function GetCbo(ByVal Field As GroupFieldDescriptor) As Object
