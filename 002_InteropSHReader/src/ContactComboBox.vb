@@ -123,6 +123,7 @@ Public Class ContactComboBox
                     If Not _cbo Is Nothing Then
                         _origForeColor = _cbo.ForeColor
                         _OrigBackColor = _cbo.BackColor
+                        _FullProtect = FullProtect
                     End If
                 ElseIf FieldName.ToUpper = "TBL_CONTACT.ACCESS" Then
                     clsScan.GetControlByType(_cbo, cControl, "ContactAccessorComposite", "Access")
@@ -131,6 +132,8 @@ Public Class ContactComboBox
                         _OrigBackColor = _cbo.BackColor
                         _FullProtect = FullProtect
                     End If
+                Else
+                    Throw
                 End If
             End Try
         End If
@@ -150,7 +153,8 @@ Public Class ContactComboBox
     Public Property Value() As Object
         Get
             ' Reads the stored value of the current contact, not the control text, so it can
-            ' differ from what the setter just wrote.
+            ' differ from what the setter just wrote. Itemized fields have no descriptor.
+            If _Field Is Nothing Then Return Nothing
             Return _Field.GetValue(ACTAPP.ApplicationState.CurrentContact)
         End Get
         Set(ByVal value As Object)
@@ -160,6 +164,7 @@ Public Class ContactComboBox
 
     Public ReadOnly Property Name() As String
         Get
+            If _Field Is Nothing Then Return Nothing
             Return _Field.Name
         End Get
     End Property
@@ -196,6 +201,8 @@ Public Class ContactComboBox
     ''' To affect actual security, use SecuritySettings. </remarks>
     Public Property Enabled() As Boolean
         Get
+            ' A disabled memo stays enabled but is read-only.
+            If _cbo.GetType.ToString = "Act.Framework.ComponentModel.ContactMemoControl" Then Return Not _cbo.ReadOnly
             Return _cbo.Enabled
         End Get
         Set(ByVal value As Boolean)
@@ -204,9 +211,10 @@ Public Class ContactComboBox
                 If Not value Then
                     ' A disabled checkbox is hidden and covered by a 13x13 picture of its current
                     ' checked state. The picture is tagged with this wrapper and kept in
-                    ' Plugin.arrContactCheckBoxes so it can be found again by field name.
+                    ' Plugin.arrContactCheckBoxes so it can be found again by field name. A picture
+                    ' that an earlier disable placed is used again.
                     Dim _chk As Object = _cbo
-                    Dim pb As New PictureBox
+                    Dim pb As PictureBox = GetOverlay()
 
                     If _chk.Checked Then
                         pb.Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.checked.gif"))
@@ -217,7 +225,7 @@ Public Class ContactComboBox
                     pb.Tag = Me
                     pb.Visible = True
                     pb.Location = _cbo.Location
-                    Plugin.arrContactCheckBoxes.Add(pb)
+                    If Not Plugin.arrContactCheckBoxes.Contains(pb) Then Plugin.arrContactCheckBoxes.Add(pb)
                     _cbo.visible = False
                     _cbo.Parent.Controls.Add(pb)
                     pb.BringToFront()
@@ -239,14 +247,14 @@ Public Class ContactComboBox
                 End If
             ElseIf _cbo.GetType.ToString = "Act.Framework.ComponentModel.ContactPictureBox" Then
                 If Not value Then
-                    Dim pb As New PictureBox
+                    Dim pb As PictureBox = GetOverlay()
                     pb.Enabled = False
                     pb.Image = _cbo.image
                     pb.Size = _cbo.size
                     pb.Tag = Me
                     pb.Visible = True
                     pb.Location = _cbo.Location
-                    Plugin.arrContactPictureBoxes.Add(pb)
+                    If Not Plugin.arrContactPictureBoxes.Contains(pb) Then Plugin.arrContactPictureBoxes.Add(pb)
                     _cbo.visible = False
                     _cbo.Parent.Controls.Add(pb)
                     pb.BringToFront()
@@ -267,12 +275,12 @@ Public Class ContactComboBox
 
             'Special handling for company and contact names. Enable/Disable the find button next
             'to the field. This fixes customer problem 26527 and 33658.
-            If _Field.Name = cCompanyFieldName OrElse _Field.Name = cContactFieldName Then
+            If Name = cCompanyFieldName OrElse Name = cContactFieldName Then
                 ' The find button is matched by position: same Top, and Left two pixels past the
                 ' field's right edge. For example, a field at Left 100 with Width 200 matches a
                 ' button at Left 302. If no button sits there, the result is Nothing.
                 Dim sp As Button = GetSpecialButton()
-                sp.Enabled = value
+                If sp IsNot Nothing Then sp.Enabled = value
             End If
         End Set
     End Property
@@ -355,6 +363,16 @@ Public Class ContactComboBox
                 Exit For
             End If
         Next
+    End Function
+
+    ''' <summary>
+    ''' The picture that an earlier disable placed over this field's control, or a new one.
+    ''' </summary>
+    Private Function GetOverlay() As PictureBox
+        For Each c As Windows.Forms.Control In _cbo.Parent.Controls
+            If TypeOf c Is PictureBox AndAlso TypeOf c.Tag Is ContactComboBox AndAlso c.Tag.LayoutControl Is _cbo Then Return c
+        Next
+        Return New PictureBox
     End Function
 
     Private Function GetCbo(ByVal Field As ContactFieldDescriptor)
