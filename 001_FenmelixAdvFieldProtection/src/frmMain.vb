@@ -21,11 +21,7 @@ Public Class frmMain
         Populate_lvwUsers()
         Populate_cboFloating()
 
-        ' An empty or missing password is replaced with a default at load, before anything can
-        ' be saved with it.
-        If sPassword = "" OrElse sPassword Is Nothing Then
-            sPassword = "Password"
-        End If
+        ' An empty or missing password stays so: SaveData asks for one before it saves.
 
         Key = Registry.CurrentUser.CreateSubKey(cAppKey & "\Application")
         ' Column 0 holds the user ID and is kept at zero width. The loop starts at 1, so a

@@ -114,6 +114,26 @@ Public Class AdminTests
     End Sub
 
     <Fact>
+    Public Sub WithNoPasswordSetOkAsksForOneAndTheReaderAppliesTheScheme()
+        Dim s As New Scheme
+        s.Full.Add("TBL_CONTACT.PHONE")
+        PrepareAddOn("", s, Anna)
+        Dim app As ActApplication = StartAdmin()
+        WithMain(app, Sub(m) m.btnOK.PerformClick(),
+                 Sub(f)
+                     Dim p = CType(f, AFP.frmPassword)
+                     p.txtNew.Text = "new"
+                     p.txtConfirm.Text = "new"
+                     p.btnOK.PerformClick()
+                 End Sub)
+        Assert.Equal({"FormTrial", "frmMain", "frmPassword"}, Seen)
+
+        app.Logon("anna")
+        Assert.False(Plugin.bLockIt, Plugin.bLockItReason)
+        Assert.False(Find(app, "TBL_CONTACT.PHONE").Enabled)
+    End Sub
+
+    <Fact>
     Public Sub SyncEnvironmentIsStoredOnOkOnlyAndAsksForRestart()
         PrepareAddOn("pw", New Scheme, Anna)
         Dim app As ActApplication = StartAdmin()
