@@ -59,12 +59,11 @@ Public Class IniReader
 
     ' Called to close down the object
     Public Sub Close(ByVal bSave As Boolean)
-        Update() ' Save the present changes
-        m_sIniFile = ""
-
         If bSave = True Then
             Update() 'Save on Close
         End If
+
+        m_sIniFile = ""
 
     End Sub
 
@@ -192,7 +191,8 @@ Public Class IniReader
 
         If xNodeList Is Nothing = False Then
 
-            For Each xNodeLoop In xNodeList
+            ' A copy of the selection: removing a node ends the enumeration of a live one.
+            For Each xNodeLoop In xNodeList.Cast(Of XmlNode).ToArray()
                 m_xIniDoc.DocumentElement.RemoveChild(xNodeLoop)
             Next
         End If

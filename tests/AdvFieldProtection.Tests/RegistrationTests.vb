@@ -102,6 +102,14 @@ Public Class RegistrationTests
         Dim after As New AFP.IniReader(file)
         Assert.False(after.KeyExists("Options", "Mode") OrElse after.SectionExists("Sync"))
         Assert.Null(after.GetSections)
+        ' Close writes the changes only when asked to.
+        after.SetKeyValue("Sync", "Server", "srv2")
+        after.Close(False)
+        Dim last As New AFP.IniReader(file)
+        Assert.Null(last.GetSections)
+        last.SetKeyValue("Sync", "Server", "srv3")
+        last.Close(True)
+        Assert.Equal("srv3", New AFP.IniReader(file).GetKeyValue("Sync", "Server"))
         IO.File.Delete(file)
     End Sub
 
