@@ -50,12 +50,16 @@ Public Class frmMain
             Dim sOldScheme As String, sNewScheme As String
             Dim coll As ICollection = newSchemes.colNamesChanged.Keys
             Dim enm As IEnumerator = coll.GetEnumerator
+            ' Rows already renamed, so that a name given up and taken by another scheme in the
+            ' same session does not move them twice.
+            Dim colRenamed As New Hashtable
             While enm.MoveNext
                 sOldScheme = CStr(enm.Current)
                 sNewScheme = CStr(newSchemes.colNamesChanged(sOldScheme))
                 For i = 0 To lvwUsers.Items.Count - 1
-                    If lvwUsers.Items(i).SubItems(cColumnWithCombo).Text = sNewScheme Then
+                    If lvwUsers.Items(i).SubItems(cColumnWithCombo).Text = sNewScheme AndAlso Not colRenamed.Contains(i) Then
                         lvwUsers.Items(i).SubItems(cColumnWithCombo).Text = sOldScheme
+                        colRenamed.Add(i, Nothing)
                     End If
                 Next
             End While

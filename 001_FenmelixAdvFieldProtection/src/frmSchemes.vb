@@ -563,9 +563,12 @@ Public Class frmSchemes
         UpdateItemsToProtect()
 
         If sCurrentScheme <> "" Then
-            ' Maps the new name to the old one for the caller. Hashtable.Add throws if the same
-            ' new name is already a key.
-            If sCurrentScheme <> txtName.Text Then colNamesChanged.Add(txtName.Text, sCurrentScheme)
+            ' Maps the new name to the name the scheme had when the editor opened, for the
+            ' caller; a scheme renamed again keeps one entry.
+            If sCurrentScheme <> txtName.Text Then
+                colNamesChanged(txtName.Text) = If(colNamesChanged.Contains(sCurrentScheme), colNamesChanged(sCurrentScheme), sCurrentScheme)
+                colNamesChanged.Remove(sCurrentScheme)
+            End If
         End If
 
         'This gets done either way.

@@ -45,6 +45,32 @@ Public Class SchemeEditorTests
     End Sub
 
     <Fact>
+    Public Sub NameGivenUpAndTakenInOneSessionLeavesEachUserOnTheirScheme()
+        PrepareAddOn("pw", Sales, Anna)
+        Dim data As New clsDataFileData(AddOnFile("Data.dat"), DBName)
+        data.AddScheme("Draft", New ArrayList, New ArrayList, New ArrayList, New ArrayList, New ArrayList, False, False, False, False)
+        data.Save()
+        Call New clsUserFileData(AddOnFile("Users.dat"), DBName).Save({Anna, Admin}, {"Sales", "Draft"})
+        StartAdmin()
+        Dim main As New frmMain
+        main.Show()
+        WithDialogs(Sub() main.mnuManageSchemes.PerformClick(),
+                    Sub(f)
+                        If Not TypeOf f Is frmSchemes Then Answer(f) : Return
+                        Dim e As frmSchemes = CType(f, frmSchemes)
+                        e.cboSchemes.SelectedIndex = 1 ' Sales becomes Old
+                        e.txtName.Text = "Old"
+                        Tick(e.lstFullProtect, "TBL_CONTACT.VIP")
+                        e.cboSchemes.SelectedIndex = 0 ' Draft becomes Sales
+                        e.txtName.Text = "Sales"
+                        Tick(e.lstFullProtect, "TBL_CONTACT.VIP")
+                        e.btnOK.PerformClick()
+                    End Sub)
+        Assert.Equal("Old", AnnasScheme(main))
+        Assert.Equal("Sales", main.lvwUsers.Items.Cast(Of ListViewItem).First(Function(i) i.Text = Admin).SubItems(main.cColumnWithCombo).Text)
+    End Sub
+
+    <Fact>
     Public Sub CancelRestoresDataFileAndDropsTheRename()
         PrepareAddOn("pw", Sales, Anna)
         StartAdmin()
