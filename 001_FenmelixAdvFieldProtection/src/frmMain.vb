@@ -33,6 +33,7 @@ Public Class frmMain
             ' has never been saved reads as 106.
             lvwUsers.Columns(i).Width = CInt(Key.GetValue("ColWidth" & CStr(i), "106"))
         Next
+        Key.Close()
 
     End Sub
 
@@ -70,8 +71,11 @@ Public Class frmMain
 
         If newSchemes.bSchemesDeleted Then
             btnCancel.Enabled = False
-            ' Reloading blanks any user whose stored scheme is no longer in Plugin.Schemes.
-            Populate_lvwUsers()
+            ' Blanks any user whose scheme is no longer in Plugin.Schemes; other unsaved
+            ' choices in the grid stay.
+            For i As Integer = 0 To lvwUsers.Items.Count - 1
+                If Not Plugin.Schemes.Contains(lvwUsers.Items(i).SubItems(cColumnWithCombo).Text) Then lvwUsers.Items(i).SubItems(cColumnWithCombo).Text = ""
+            Next
         End If
 
     End Sub
@@ -282,6 +286,7 @@ Public Class frmMain
         For i = 1 To lvwUsers.Columns.Count - 1
             Key.SetValue("ColWidth" & CStr(i), lvwUsers.Columns(i).Width)
         Next
+        Key.Close()
 
     End Sub
 
@@ -317,10 +322,12 @@ Public Class frmMain
         ' A missing value reads as an empty string, so a first-time setting also counts as a
         ' change.
         Dim sOldValue As String = CStr(Key.GetValue(sActualDBName, String.Empty))
+        Key.Close()
         Dim syncOptions As New frmSyncOptions
         If syncOptions.ShowDialog() = DialogResult.OK Then
             Key = Registry.CurrentUser.CreateSubKey(cAppKey & "\Application")
             Dim sNewValue As String = CStr(Key.GetValue(sActualDBName, String.Empty))
+            Key.Close()
             ' The comparison ignores case. The window closes only when the stored environment
             ' actually changed.
             If sOldValue.ToLower() <> sNewValue.ToLower() Then
