@@ -105,6 +105,12 @@ Public Class frmSchemes
                     txtName.Focus()
                     Exit Sub
                 End If
+                'Nor gave it the name of another scheme: each name is stored once.
+                If txtName.Text <> sCurrentScheme AndAlso Plugin.Schemes.Contains(txtName.Text) Then
+                    MessageBox.Show("A scheme with this name already exists.", Plugin.cAppName, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    txtName.Focus()
+                    Exit Sub
+                End If
 
                 SaveChanges(txtName.Text)
                 btnDelete.Enabled = True
@@ -310,9 +316,9 @@ Public Class frmSchemes
             MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
                 ' cboSchemes.Text is already the newly chosen scheme. The edits are stored under
                 ' txtName.Text, and the combo then reselects the new choice.
-                If txtName.Text = "" OrElse txtName.Text = cTypeAName Then
-                    ' As on OK, an unnamed scheme is not saved: the combo goes back to it.
-                    MessageBox.Show("Please give a name to your new scheme.", Plugin.cAppName, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                If txtName.Text = "" OrElse txtName.Text = cTypeAName OrElse (txtName.Text <> sCurrentScheme AndAlso Plugin.Schemes.Contains(txtName.Text)) Then
+                    ' As on OK, a scheme without a name of its own is not saved: the combo goes back to it.
+                    MessageBox.Show(If(Plugin.Schemes.Contains(txtName.Text), "A scheme with this name already exists.", "Please give a name to your new scheme."), Plugin.cAppName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                     bSkip = True
                     cboSchemes.Text = If(sCurrentScheme = "", cNewItem, sCurrentScheme)
                     bSkip = False

@@ -109,12 +109,18 @@ Public Class SchemeEditorTests
         WithDialogs(Sub() e.cboSchemes.SelectedIndex = 1, AddressOf Answer)
         Assert.Equal({"TBL_CONTACT.NOTES"}, Saved("Sales", clsDataFileData.ProtectType.Init))
         Assert.Equal({"Contact.Personal"}, Saved("Sales", clsDataFileData.ProtectType.Tabs))
-        ' A new scheme without a name is neither saved on switching away nor on OK.
+        ' A new scheme without a name, or with another scheme's name, is neither saved on
+        ' switching away nor on OK.
         Tick(e.lstFullProtect, "TBL_CONTACT.VIP")
         WithDialogs(Sub() e.cboSchemes.SelectedIndex = 0, AddressOf Answer)
         Assert.Equal("Create new scheme", e.cboSchemes.Text)
         WithDialogs(Sub() e.btnOK.PerformClick(), AddressOf Answer)
+        e.txtName.Text = "Sales"
+        WithDialogs(Sub() e.cboSchemes.SelectedIndex = 0, AddressOf Answer)
+        Assert.Equal("Create new scheme", e.cboSchemes.Text)
+        WithDialogs(Sub() e.btnOK.PerformClick(), AddressOf Answer)
         Assert.False(e.IsDisposed)
+        Assert.Equal({"TBL_CONTACT.PHONE"}, Saved("Sales", clsDataFileData.ProtectType.Full))
         Assert.Equal(1, New clsDataFileData(AdminPlugin.cSchemesFile, DBName).SchemesData.Count)
         e.txtName.Text = "New"
         WithDialogs(Sub() e.btnOK.PerformClick(), AddressOf Answer)
