@@ -12,39 +12,39 @@ Public Class Crypto
     Public Sub EncryptFile(ByVal PlainFilePath As String, ByVal EncryptedFilePath As String)
         Dim Encryptor As ICryptoTransform = mProvider.CreateEncryptor()
         Dim ByteReaded As Byte
-        Dim BinReader As New BinaryReader(System.IO.File.OpenRead(PlainFilePath))
-        Dim Stream As IO.FileStream = System.IO.File.OpenWrite(EncryptedFilePath)
-        Dim CryptoStream As New CryptoStream(Stream, Encryptor, CryptoStreamMode.Write)
+        Using BinReader As New BinaryReader(System.IO.File.OpenRead(PlainFilePath))
+            Using CryptoStream As New CryptoStream(System.IO.File.Create(EncryptedFilePath), Encryptor, CryptoStreamMode.Write)
 
-        Try
-            While True
-                ByteReaded = BinReader.ReadByte()
-                CryptoStream.WriteByte(ByteReaded)
-            End While
-        Catch
-            'Error
-            CryptoStream.FlushFinalBlock()
-            CryptoStream.Flush()
-        End Try
-        CryptoStream.Close()
-        BinReader.Close()
+                Try
+                    While True
+                        ByteReaded = BinReader.ReadByte()
+                        CryptoStream.WriteByte(ByteReaded)
+                    End While
+                Catch ex As EndOfStreamException
+                    'End of the plain file
+                    CryptoStream.FlushFinalBlock()
+                    CryptoStream.Flush()
+                End Try
+            End Using
+        End Using
     End Sub
 
     Public Sub DecryptFile(ByVal EncryptedFilePath As String, ByVal DecryptedFilePath As String)
         Dim Decryptor As ICryptoTransform = mProvider.CreateDecryptor()
-        Dim CryptoStream As New CryptoStream(System.IO.File.OpenRead(EncryptedFilePath), Decryptor, CryptoStreamMode.Read)
-        Dim ByteReaded As Byte, BinReader As New BinaryReader(CryptoStream), BinWriter As New BinaryWriter(System.IO.File.OpenWrite(DecryptedFilePath))
+        Dim ByteReaded As Byte
+        Using BinReader As New BinaryReader(New CryptoStream(System.IO.File.OpenRead(EncryptedFilePath), Decryptor, CryptoStreamMode.Read))
+            Using BinWriter As New BinaryWriter(System.IO.File.Create(DecryptedFilePath))
 
-        Try
-            While True
-                ByteReaded = BinReader.ReadByte
-                BinWriter.Write(ByteReaded)
-            End While
-        Catch
-            BinWriter.Flush()
-        End Try
-        BinWriter.Close()
-        BinReader.Close()
+                Try
+                    While True
+                        ByteReaded = BinReader.ReadByte
+                        BinWriter.Write(ByteReaded)
+                    End While
+                Catch ex As EndOfStreamException
+                    BinWriter.Flush()
+                End Try
+            End Using
+        End Using
     End Sub
 
     Public Shared Function EncryptString(ByVal AString As String) As String
@@ -83,7 +83,7 @@ Public Class Crypto
     Public Shared Function DecryptString(ByVal AString As String) As String
         Dim ms As MemoryStream, result() As Byte
         Dim CryptoStream As CryptoStream, iSize As Integer
-        Dim Decryptor As ICryptoTransform, i As Integer, EncodedString As String
+        Dim Decryptor As ICryptoTransform, EncodedString As String
         If AString = String.Empty Then Return AString
         result = Convert.FromBase64String(AString)
         Try
@@ -97,9 +97,8 @@ Public Class Crypto
                 iSize = CInt(ms.Length)
                 ReDim result(iSize - 1)
                 ms.Read(result, 0, iSize)
-                For i = 0 To iSize - 1
-                    EncodedString &= CStr(Chr(result(i)))
-                Next i
+                ' EncryptString writes the text as UTF-8.
+                EncodedString = System.Text.Encoding.UTF8.GetString(result, 0, iSize)
                 EncodedString = Deformat(EncodedString)
                 Return EncodedString
             Finally
