@@ -102,12 +102,8 @@ Public Class clsDataFileData
 
         ThisDBData = _DBName & _SepBetweenDBNameSchemes & ThisSchemeDataAsString
 
-        If _OtherDBsData(_OtherDBsData.GetUpperBound(0)) Is Nothing Then
-            _OtherDBsData(_OtherDBsData.GetUpperBound(0)) = Crypto.EncryptString(ThisDBData)
-        Else
-            ReDim Preserve _OtherDBsData(_OtherDBsData.GetUpperBound(0) + 1)
-            _OtherDBsData(_OtherDBsData.GetUpperBound(0)) = Crypto.EncryptString(ThisDBData)
-        End If
+        ' The last slot is this database's: empty after reading, and replaced on each save.
+        _OtherDBsData(_OtherDBsData.GetUpperBound(0)) = Crypto.EncryptString(ThisDBData)
 
         sw = IO.File.CreateText(_FileLocation)
         DataOfDBs = Crypto.EncryptString(_Password)

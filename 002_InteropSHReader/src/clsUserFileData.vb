@@ -56,7 +56,7 @@ Public Class clsUserFileData
                             End If
                         End Try
 
-                        _UsersHashTable.Add(uid.ToString, UserSchemeArray(1))
+                        If uid <> Guid.Empty Then _UsersHashTable.Add(uid.ToString, UserSchemeArray(1))
                     Catch ex As Exception
 
                     End Try
@@ -92,15 +92,11 @@ Public Class clsUserFileData
     End Sub
 
     Public Sub Save(ByVal UsersString As String)
-        UsersString = _DBName & _SepBetweenDBNameData & _UsersString
+        UsersString = _DBName & _SepBetweenDBNameData & UsersString
 
 
-        If _OtherDBsData(_OtherDBsData.GetUpperBound(0)) Is Nothing Then
-            _OtherDBsData(_OtherDBsData.GetUpperBound(0)) = Crypto.EncryptString(UsersString)
-        Else
-            ReDim Preserve _OtherDBsData(_OtherDBsData.GetUpperBound(0) + 1)
-            _OtherDBsData(_OtherDBsData.GetUpperBound(0)) = Crypto.EncryptString(UsersString)
-        End If
+        ' The last slot is this database's: empty after reading, and replaced on each save.
+        _OtherDBsData(_OtherDBsData.GetUpperBound(0)) = Crypto.EncryptString(UsersString)
 
         Dim sw As IO.StreamWriter = IO.File.CreateText(_FileLocation), i As Integer
         Dim DataOfDBs As String = Crypto.EncryptString(_Password)
