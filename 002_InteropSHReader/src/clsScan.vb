@@ -25,6 +25,7 @@ Public Class clsScan
 
                 If c.Controls.Count > 0 Then
                     ScanForFieldControl(cbo, c, Field)
+                    If cbo IsNot Nothing Then Exit Sub
                 End If
               
             Next
@@ -115,6 +116,7 @@ Public Class clsScan
 
                     If c.Controls.Count > 0 Then
                         GetControlByType(cbo, c, ControlType, ControlName)
+                        If cbo IsNot Nothing Then Exit Sub
                     End If
                 Next
 

@@ -82,12 +82,13 @@ Public Class clsTraceLog
            Try
                ' Joins the machine-wide and per-user values, so either part may be empty. On a
                ' registry error, whatever was read so far is returned.
-               Dim sub_HKLM As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\ACT\" & KeyName)
-               Dim sub_HKCU As RegistryKey
-               InfoFromACTReg = sub_HKLM.GetValue(ValueName)
+               Using sub_HKLM As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\ACT\" & KeyName)
+                   InfoFromACTReg = sub_HKLM.GetValue(ValueName)
+               End Using
 
-               sub_HKCU = Registry.CurrentUser.CreateSubKey("Software\ACT\" & KeyName)
-               InfoFromACTReg = InfoFromACTReg & sub_HKCU.GetValue(ValueName)
+               Using sub_HKCU As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\ACT\" & KeyName)
+                   InfoFromACTReg = InfoFromACTReg & sub_HKCU.GetValue(ValueName)
+               End Using
            Catch ex As Exception
 
            End Try

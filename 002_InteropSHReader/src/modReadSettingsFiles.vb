@@ -16,19 +16,20 @@ Public Module modReadSettingsFiles
 		' Each file holds one line of encrypted tokens separated by ":", the password first. Only
 		' the password token is replaced; the other tokens are written back unchanged.
 		For Each FileLocation As String In New String() {SchemeFileLocation, UserFileLocation}
-			Dim r As New StreamReader(FileLocation)
-			Dim rest1 As String = r.ReadLine
-			r.Close()
+			Dim rest1 As String
+			Using r As New StreamReader(FileLocation)
+				rest1 = r.ReadLine
+			End Using
 
 			' The reader is closed before the file is reopened for writing.
-			Dim w As StreamWriter = File.CreateText(FileLocation)
-			If rest1 <> "" AndAlso rest1.IndexOf(":") > -1 Then
-				w.WriteLine(s & rest1.Substring(rest1.IndexOf(":")))
-			Else
-				w.WriteLine(s)
-			End If
-			w.Flush()
-			w.Close()
+			Using w As StreamWriter = File.CreateText(FileLocation)
+				If rest1 <> "" AndAlso rest1.IndexOf(":") > -1 Then
+					w.WriteLine(s & rest1.Substring(rest1.IndexOf(":")))
+				Else
+					w.WriteLine(s)
+				End If
+				w.Flush()
+			End Using
 		Next
 
 	End Sub

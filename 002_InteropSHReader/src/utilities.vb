@@ -370,7 +370,7 @@ Public Class FileInfoExt
     ''' </summary>
     Public ReadOnly Property CoreFileName() As String
         Get
-            Return m_fFile.FullName.Replace(m_fFile.DirectoryName, "").Replace(m_fFile.Extension, "").Replace(GetFolderSeparator(m_fFile.DirectoryName), "")
+            Return Path.GetFileNameWithoutExtension(m_fFile.FullName)
         End Get
     End Property
 
