@@ -25,4 +25,71 @@ Public Class DataFileTests
         Assert.Equal(0, New clsDataFileData(path, "other").SchemesData.Count)
     End Sub
 
+    <Fact>
+    Public Sub SavingAgainKeepsOneEntryForTheDatabase()
+        Dim path As String = IO.Path.GetTempFileName()
+        Dim data As New clsDataFileData(path, "demo")
+        data.Password = "secret"
+        data.AddScheme("Sales", New ArrayList({"TBL_CONTACT.PHONE"}), New ArrayList, New ArrayList, New ArrayList, New ArrayList, False, False, False, False)
+        data.Save()
+        data.Save()
+        ' The password, then one entry per database.
+        Assert.Equal(2, IO.File.ReadAllText(path).Trim.Split(":"c).Length)
+
+        Dim users As New clsUserFileData(IO.Path.GetTempFileName(), "demo")
+        users.Password = "secret"
+        users.Save({Anna}, {"Sales"})
+        users.Save({Anna}, {"Support"})
+        Assert.Equal(2, IO.File.ReadAllText(users.FileLocation).Trim.Split(":"c).Length)
+        Assert.Equal("Support", New clsUserFileData(users.FileLocation, "demo").UsersData(Anna))
+    End Sub
+
+    <Fact>
+    Public Sub UsersGivenToSaveAreStored()
+        Dim users As New clsUserFileData(IO.Path.GetTempFileName(), "demo")
+        users.Password = "secret"
+        users.Save(Anna & "=Sales")
+        Assert.Equal("Sales", New clsUserFileData(users.FileLocation, "demo").UsersData(Anna))
+    End Sub
+
+    <Fact>
+    Public Sub SchemeNameWithAccentedCapitalReadsBack()
+        Dim path As String = IO.Path.GetTempFileName()
+        Dim data As New clsDataFileData(path, "demo")
+        data.Password = "secret"
+        data.AddScheme("Órdenes Øst", New ArrayList({"TBL_CONTACT.PHONE"}), New ArrayList, New ArrayList, New ArrayList, New ArrayList, False, False, False, False)
+        data.Save()
+        Assert.Equal({"Órdenes Øst"}, New clsDataFileData(path, "demo").SchemesData.Keys.Cast(Of String).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub FileEncryptedOrDecryptedOverALongerFileHoldsOnlyTheNewData()
+        Dim plain As String = IO.Path.GetTempFileName(), encrypted As String = IO.Path.GetTempFileName(), decrypted As String = IO.Path.GetTempFileName()
+        Dim c As New Crypto
+        IO.File.WriteAllText(plain, New String("x"c, 100))
+        c.EncryptFile(plain, encrypted)
+        c.DecryptFile(encrypted, decrypted)
+        IO.File.WriteAllText(plain, "short")
+        c.EncryptFile(plain, encrypted)
+        c.DecryptFile(encrypted, decrypted)
+        Assert.Equal("short", IO.File.ReadAllText(decrypted))
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseNameIsTheFileNameWithOrWithoutExtension()
+        Assert.Equal("testdb", New FileInfoExt(IO.Path.Combine(IO.Path.GetTempPath(), "testdb")).CoreFileName)
+        Assert.Equal("testdb", New FileInfoExt(IO.Path.Combine(IO.Path.GetTempPath(), "testdb.pad")).CoreFileName)
+    End Sub
+
+    <Fact>
+    Public Sub ControlScanStopsAtTheMatchInANestedContainer()
+        Dim outer As New Panel, inner As New Panel, first As New TextBox With {.Name = "Access"}
+        inner.Controls.Add(first)
+        outer.Controls.Add(inner)
+        outer.Controls.Add(New TextBox With {.Name = "Access"})
+        Dim found As Object = Nothing
+        clsScan.GetControlByType(found, outer, "TextBox", "Access")
+        Assert.Same(first, found)
+    End Sub
+
 End Class
