@@ -12,8 +12,11 @@ Public Class Crypto
     Public Sub EncryptFile(ByVal PlainFilePath As String, ByVal EncryptedFilePath As String)
         Dim Encryptor As ICryptoTransform = mProvider.CreateEncryptor()
         Dim ByteReaded As Byte
+        ' The files are closed whatever happens; the crypto stream holds nothing else, and closing
+        ' it after an error would throw again.
         Using BinReader As New BinaryReader(System.IO.File.OpenRead(PlainFilePath))
-            Using CryptoStream As New CryptoStream(System.IO.File.Create(EncryptedFilePath), Encryptor, CryptoStreamMode.Write)
+            Using Stream As IO.FileStream = System.IO.File.Create(EncryptedFilePath)
+                Dim CryptoStream As New CryptoStream(Stream, Encryptor, CryptoStreamMode.Write)
 
                 Try
                     While True
@@ -31,8 +34,10 @@ Public Class Crypto
 
     Public Sub DecryptFile(ByVal EncryptedFilePath As String, ByVal DecryptedFilePath As String)
         Dim Decryptor As ICryptoTransform = mProvider.CreateDecryptor()
-        Dim ByteReaded As Byte
-        Using BinReader As New BinaryReader(New CryptoStream(System.IO.File.OpenRead(EncryptedFilePath), Decryptor, CryptoStreamMode.Read))
+        ' As in EncryptFile, only the files are closed.
+        Using Stream As IO.FileStream = System.IO.File.OpenRead(EncryptedFilePath)
+            Dim CryptoStream As New CryptoStream(Stream, Decryptor, CryptoStreamMode.Read)
+            Dim ByteReaded As Byte, BinReader As New BinaryReader(CryptoStream)
             Using BinWriter As New BinaryWriter(System.IO.File.Create(DecryptedFilePath))
 
                 Try
