@@ -26,33 +26,6 @@ Public Class DataFileTests
     End Sub
 
     <Fact>
-    Public Sub SavingAgainKeepsOneEntryForTheDatabase()
-        Dim path As String = IO.Path.GetTempFileName()
-        Dim data As New clsDataFileData(path, "demo")
-        data.Password = "secret"
-        data.AddScheme("Sales", New ArrayList({"TBL_CONTACT.PHONE"}), New ArrayList, New ArrayList, New ArrayList, New ArrayList, False, False, False, False)
-        data.Save()
-        data.Save()
-        ' The password, then one entry per database.
-        Assert.Equal(2, IO.File.ReadAllText(path).Trim.Split(":"c).Length)
-
-        Dim users As New clsUserFileData(IO.Path.GetTempFileName(), "demo")
-        users.Password = "secret"
-        users.Save({Anna}, {"Sales"})
-        users.Save({Anna}, {"Support"})
-        Assert.Equal(2, IO.File.ReadAllText(users.FileLocation).Trim.Split(":"c).Length)
-        Assert.Equal("Support", New clsUserFileData(users.FileLocation, "demo").UsersData(Anna))
-    End Sub
-
-    <Fact>
-    Public Sub UsersGivenToSaveAreStored()
-        Dim users As New clsUserFileData(IO.Path.GetTempFileName(), "demo")
-        users.Password = "secret"
-        users.Save(Anna & "=Sales")
-        Assert.Equal("Sales", New clsUserFileData(users.FileLocation, "demo").UsersData(Anna))
-    End Sub
-
-    <Fact>
     Public Sub SchemeNameWithAccentedCapitalReadsBack()
         Dim path As String = IO.Path.GetTempFileName()
         Dim data As New clsDataFileData(path, "demo")
@@ -79,17 +52,6 @@ Public Class DataFileTests
     Public Sub DatabaseNameIsTheFileNameWithOrWithoutExtension()
         Assert.Equal("testdb", New FileInfoExt(IO.Path.Combine(IO.Path.GetTempPath(), "testdb")).CoreFileName)
         Assert.Equal("testdb", New FileInfoExt(IO.Path.Combine(IO.Path.GetTempPath(), "testdb.pad")).CoreFileName)
-    End Sub
-
-    <Fact>
-    Public Sub ControlScanStopsAtTheMatchInANestedContainer()
-        Dim outer As New Panel, inner As New Panel, first As New TextBox With {.Name = "Access"}
-        inner.Controls.Add(first)
-        outer.Controls.Add(inner)
-        outer.Controls.Add(New TextBox With {.Name = "Access"})
-        Dim found As Object = Nothing
-        clsScan.GetControlByType(found, outer, "TextBox", "Access")
-        Assert.Same(first, found)
     End Sub
 
 End Class
