@@ -149,7 +149,7 @@ Public Class CompanyComboBox
                     ' wrapper, and the image is recorded in Plugin.arrCompanyCheckBoxes. An image
                     ' that an earlier disable placed is used again.
                     Dim llc As Object = _cbo
-                    Dim pb As PictureBox = GetOverlay()
+                    Dim pb As PictureBox = clsScan.GetOverlay(_cbo)
                     If llc.Checked Then
                         pb.Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.checked.gif"))
                     Else
@@ -193,7 +193,7 @@ Public Class CompanyComboBox
 
                     ' A picture is frozen the same way: a disabled copy with the same image and
                     ' size covers the hidden original.
-                    Dim pb As PictureBox = GetOverlay()
+                    Dim pb As PictureBox = clsScan.GetOverlay(_cbo)
                     pb.Enabled = False
                     pb.Image = _cbo.image
                     pb.Size = _cbo.size
@@ -285,16 +285,6 @@ Public Class CompanyComboBox
         ' The company descriptor is looked up by its "Table.Column" name.
         cfd = Plugin.ACTAPP.ActFramework.Companies.GetCompanyFieldDescriptor(Field.TableName & "." & Field.ColumnName)
         Convert = cfd
-    End Function
-
-    ''' <summary>
-    ''' The picture that an earlier disable placed over this field's control, or a new one.
-    ''' </summary>
-    Private Function GetOverlay() As PictureBox
-        For Each ctl As Control In _cbo.Parent.Controls
-            If TypeOf ctl Is PictureBox AndAlso TypeOf ctl.Tag Is CompanyComboBox AndAlso ctl.Tag.LayoutControl Is _cbo Then Return ctl
-        Next
-        GetOverlay = New PictureBox
     End Function
 
     Private Function GetCbo(ByVal Field As Act.Framework.Companies.CompanyFieldDescriptor) As Object

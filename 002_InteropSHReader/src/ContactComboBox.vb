@@ -214,7 +214,7 @@ Public Class ContactComboBox
                     ' Plugin.arrContactCheckBoxes so it can be found again by field name. A picture
                     ' that an earlier disable placed is used again.
                     Dim _chk As Object = _cbo
-                    Dim pb As PictureBox = GetOverlay()
+                    Dim pb As PictureBox = clsScan.GetOverlay(_cbo)
 
                     If _chk.Checked Then
                         pb.Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.checked.gif"))
@@ -247,7 +247,7 @@ Public Class ContactComboBox
                 End If
             ElseIf _cbo.GetType.ToString = "Act.Framework.ComponentModel.ContactPictureBox" Then
                 If Not value Then
-                    Dim pb As PictureBox = GetOverlay()
+                    Dim pb As PictureBox = clsScan.GetOverlay(_cbo)
                     pb.Enabled = False
                     pb.Image = _cbo.image
                     pb.Size = _cbo.size
@@ -363,16 +363,6 @@ Public Class ContactComboBox
                 Exit For
             End If
         Next
-    End Function
-
-    ''' <summary>
-    ''' The picture that an earlier disable placed over this field's control, or a new one.
-    ''' </summary>
-    Private Function GetOverlay() As PictureBox
-        For Each c As Windows.Forms.Control In _cbo.Parent.Controls
-            If TypeOf c Is PictureBox AndAlso TypeOf c.Tag Is ContactComboBox AndAlso c.Tag.LayoutControl Is _cbo Then Return c
-        Next
-        Return New PictureBox
     End Function
 
     Private Function GetCbo(ByVal Field As ContactFieldDescriptor)

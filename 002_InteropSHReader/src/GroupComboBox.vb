@@ -193,7 +193,7 @@ Public Class GroupComboBox
                     Dim c As Object
                     c = _cbo
 
-                    Dim pb As PictureBox = GetOverlay()
+                    Dim pb As PictureBox = clsScan.GetOverlay(_cbo)
                     If c.Checked Then
                         pb.Image = System.Drawing.Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("Interop.SHReader.checked.gif"))
                     Else
@@ -243,7 +243,7 @@ Public Class GroupComboBox
                 If IsEnabled = False Then
 
                     ' The copy keeps the original's image and size and takes no input.
-                    Dim pb As PictureBox = GetOverlay()
+                    Dim pb As PictureBox = clsScan.GetOverlay(_cbo)
                     pb.Enabled = False
                     pb.Image = _cbo.image
                     pb.Size = _cbo.size
@@ -345,18 +345,6 @@ Public Class GroupComboBox
             End If
         Next
 
-    End Function
-
-    ''' <summary>
-    ''' The picture that an earlier disable placed over this field's control, or a new one.
-    ''' </summary>
-    Private Function GetOverlay() As PictureBox
-        For Each ctl As Control In _cbo.Parent.Controls
-            If TypeOf ctl Is PictureBox AndAlso TypeOf ctl.Tag Is GroupComboBox AndAlso ctl.Tag.LayoutControl Is _cbo Then
-                Return ctl
-            End If
-        Next
-        Return New PictureBox
     End Function
 
     Private Function GetCbo(ByVal Field As GroupFieldDescriptor) As Object

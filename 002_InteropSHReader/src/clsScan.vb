@@ -32,6 +32,17 @@ Public Class clsScan
         End If
     End Sub
 
+    ''' <summary>
+    ''' The picture that an earlier disable placed over cbo (its Tag is cbo's field wrapper), or a
+    ''' new one.
+    ''' </summary>
+    Public Shared Function GetOverlay(ByVal cbo As Control) As PictureBox
+        For Each c As Control In cbo.Parent.Controls
+            If TypeOf c Is PictureBox AndAlso (TypeOf c.Tag Is ContactComboBox OrElse TypeOf c.Tag Is CompanyComboBox OrElse TypeOf c.Tag Is GroupComboBox) AndAlso c.Tag.LayoutControl Is cbo Then Return c
+        Next
+        Return New PictureBox
+    End Function
+
     Private Shared Function ScanForControl(ByVal c As Control, ByVal Field As DBFieldDescriptor) As Object
       
 
