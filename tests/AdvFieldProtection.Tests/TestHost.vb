@@ -98,7 +98,7 @@ Public Module TestHost
         Registry.CurrentUser.CreateSubKey(Plugin.cAppKey & "\Application").DeleteValue(DBName, False)
         Plugin.bLockIt = False
         Plugin.logonMatchInsteadOfRecordManager = False
-        Dim m As Type = GetType(Plugin).Assembly.GetType("Interop.SHReader.Module1")
+        Dim m As Type = GetType(Plugin).Assembly.GetType("Interop.SHReader.modProtection")
         m.GetField("ccContact", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
         GetType(Plugin).GetField("arrDisabled", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList

@@ -2,7 +2,7 @@ Option Explicit On
 Imports Microsoft.Win32
 Imports System.IO
 
-Module Module1
+Module modProtection
     Public Key As RegistryKey
     Private sPassword As String
     Private sDBName As String
