@@ -437,15 +437,15 @@ Public Class Plugin
 
 				If logonMatchInsteadOfRecordManager AndAlso LogonMatchFieldContact IsNot Nothing Then
 
-					Dim ContictLogonMatchValue = CType(LogonMatchFieldContact.GetValue(ACTAPP.ApplicationState.CurrentContact), String)
+					Dim ContactLogonMatchValue = CType(LogonMatchFieldContact.GetValue(ACTAPP.ApplicationState.CurrentContact), String)
 
 					' An empty logon-match value counts as a match, so the record stays editable.
-					If ContictLogonMatchValue = String.Empty Then
+					If ContactLogonMatchValue = String.Empty Then
 						Protect(True)
 					Else
 						' Case-insensitive substring test. For example, a field holding "sales1;
 						' sales2" matches username "Sales2".
-						Protect((ContictLogonMatchValue.ToLower.IndexOf(ExpReg.Username.ToLower) > -1))
+						Protect((ContactLogonMatchValue.ToLower.IndexOf(ExpReg.Username.ToLower) > -1))
 					End If
 
 

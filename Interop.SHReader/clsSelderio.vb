@@ -171,7 +171,7 @@ Public Class clsSelderio
 	'Properties
 	'-----------
 	
-	Public ReadOnly Property IsActived() As Boolean
+	Public ReadOnly Property IsActivated() As Boolean
 		Get
 			' Re-checks the file on every call, while IsOn is fixed at construction.
 			Return _fFile.Exists

@@ -25,7 +25,7 @@ Module modProtection
     Private ccState As ContactComboBox
     Private ccZip As ContactComboBox
     Private tc As TabControl
-    Private ACTAPP1 As Object
+    Private ACTAPPLateBound As Object
     Private bTracingOn As Boolean = True
     Private bRedo As Boolean
 
@@ -59,7 +59,7 @@ Module modProtection
         Dim DatabaseFromRegistry As String
 
         ACTAPP = ACTAPPL
-        ACTAPP1 = ACTAPPL
+        ACTAPPLateBound = ACTAPPL
 
         Log.Write("-------------------------------------")
         Log.Write("ACTAPP:OK")
@@ -220,7 +220,7 @@ Module modProtection
                 'So, get the scheme associated to the current user
                 Dim sScheme As String = CStr(UsersData(ACTAPP.ActFramework.CurrentUser.ID.ToString))
 
-                If Selderio.IsActived Then
+                If Selderio.IsActivated Then
                     Log.Write("Selderio is activated.")
                     Log.Write("Selderio is on: " & Selderio.IsOn)
                     If Selderio.IsOn Then
@@ -283,7 +283,7 @@ Module modProtection
 
         If FieldsToFullyProtect.Count = 0 Then
         Else
-            Dim enumArrTabsToHide As IEnumerator
+            Dim enumItems As IEnumerator
             Dim sCurrentViewName As String = ACTAPP.CurrentViewName
 
             Try
@@ -298,18 +298,18 @@ Module modProtection
             '2 - loop through entire list for that type
             If sCurrentViewName.IndexOf("ContactDetail") > -1 Then
 
-                enumArrTabsToHide = FieldsToFullyProtect.GetEnumerator
-                While enumArrTabsToHide.MoveNext
+                enumItems = FieldsToFullyProtect.GetEnumerator
+                While enumItems.MoveNext
                     ' Each entry has its own Try, so one field that cannot be found does not stop
                     ' the rest.
                     Try
                         ' Empty entries are skipped here; in the company and group views they go
                         ' through the Try and fail there.
-                        If enumArrTabsToHide.Current.ToString <> String.Empty Then
-                            Dim contactCbo As New ContactComboBox(enumArrTabsToHide.Current.ToString, True)
+                        If enumItems.Current.ToString <> String.Empty Then
+                            Dim contactCbo As New ContactComboBox(enumItems.Current.ToString, True)
                             ' These two fields are hidden rather than disabled.
-                            If enumArrTabsToHide.Current.ToString = "TBL_CONTACT.RECORDMANAGER" _
-                            Or enumArrTabsToHide.Current.ToString = "TBL_CONTACT.ACCESS" Then
+                            If enumItems.Current.ToString = "TBL_CONTACT.RECORDMANAGER" _
+                            Or enumItems.Current.ToString = "TBL_CONTACT.ACCESS" Then
                                 contactCbo.Visible = Action = Action.Enable
                             Else
                                 ' The comparison gives True only for Action.Enable, so Disable
@@ -319,62 +319,62 @@ Module modProtection
                             Log.Write("contactCbo.Name: " & contactCbo.Name)
                         End If
                     Catch ex As Exception
-                        Log.Write(enumArrTabsToHide.Current.ToString & ": " & ex.Message)
+                        Log.Write(enumItems.Current.ToString & ": " & ex.Message)
                     End Try
 
 
                 End While
 
                 If FenmelixFullyProtect.Count > 0 Then
-                    enumArrTabsToHide = FenmelixFullyProtect.GetEnumerator
-                    While enumArrTabsToHide.MoveNext
+                    enumItems = FenmelixFullyProtect.GetEnumerator
+                    While enumItems.MoveNext
                         Try
-                            Dim arrtab As String()
+                            Dim arrEntry As String()
                             ' Entries must split into exactly three comma-separated parts, for
                             ' example "1,A,B". The first part selects the view: "0" contact, "1"
                             ' company, "2" group. Entries of any other shape are skipped.
-                            arrtab = enumArrTabsToHide.Current.ToString.Split(New Char() {CChar(",")})
+                            arrEntry = enumItems.Current.ToString.Split(New Char() {CChar(",")})
 
-                            If arrtab.GetUpperBound(0) = 2 Then
-                                If arrtab(0) = "0" Then 'Contact
+                            If arrEntry.GetUpperBound(0) = 2 Then
+                                If arrEntry(0) = "0" Then 'Contact
 
-                                    Dim FenmelixControl As New FenmelixControl(arrtab(1), arrtab(2))
+                                    Dim FenmelixControl As New FenmelixControl(arrEntry(1), arrEntry(2))
                                     FenmelixControl.Enabled = Action = Action.Enable
                                 End If
                             End If
                         Catch ex As Exception
-                            Log.Write(enumArrTabsToHide.Current.ToString & ": " & ex.Message)
+                            Log.Write(enumItems.Current.ToString & ": " & ex.Message)
                         End Try
                     End While
                 End If
 
                 If FenmelixToHide.Count > 0 Then
-                    enumArrTabsToHide = FenmelixToHide.GetEnumerator
-                    While enumArrTabsToHide.MoveNext
+                    enumItems = FenmelixToHide.GetEnumerator
+                    While enumItems.MoveNext
                         Try
-                            Dim arrtab As String()
-                            arrtab = enumArrTabsToHide.Current.ToString.Split(New Char() {CChar(",")})
+                            Dim arrEntry As String()
+                            arrEntry = enumItems.Current.ToString.Split(New Char() {CChar(",")})
 
-                            If arrtab.GetUpperBound(0) = 2 Then
-                                If arrtab(0) = "0" Then 'Contact Control
+                            If arrEntry.GetUpperBound(0) = 2 Then
+                                If arrEntry(0) = "0" Then 'Contact Control
 
-                                    Dim FenmelixControl As New FenmelixControl(arrtab(1), arrtab(2))
+                                    Dim FenmelixControl As New FenmelixControl(arrEntry(1), arrEntry(2))
                                     FenmelixControl.Visible = Action = Action.Enable
                                 End If
                             End If
                         Catch ex As Exception
-                            Log.Write(enumArrTabsToHide.Current.ToString & ": " & ex.Message)
+                            Log.Write(enumItems.Current.ToString & ": " & ex.Message)
                         End Try
                     End While
                 End If
 
             ElseIf sCurrentViewName.IndexOf("CompanyDetail") > -1 Then
-                enumArrTabsToHide = FieldsToFullyProtect.GetEnumerator
-                While enumArrTabsToHide.MoveNext
+                enumItems = FieldsToFullyProtect.GetEnumerator
+                While enumItems.MoveNext
                     Try
-                        Dim comp As New CompanyComboBox(enumArrTabsToHide.Current.ToString, True)
-                        If enumArrTabsToHide.Current.ToString = "TBL_COMPANY.RECORDMANAGER" _
-                        Or enumArrTabsToHide.Current.ToString = "TBL_COMPANY.ACCESS" Then
+                        Dim comp As New CompanyComboBox(enumItems.Current.ToString, True)
+                        If enumItems.Current.ToString = "TBL_COMPANY.RECORDMANAGER" _
+                        Or enumItems.Current.ToString = "TBL_COMPANY.ACCESS" Then
                             comp.Visible = Action = Action.Enable
                         Else
                             comp.Enabled = Action = Action.Enable
@@ -384,97 +384,97 @@ Module modProtection
                 End While
 
                 If FenmelixFullyProtect.Count > 0 Then
-                    enumArrTabsToHide = FenmelixFullyProtect.GetEnumerator
-                    While enumArrTabsToHide.MoveNext
+                    enumItems = FenmelixFullyProtect.GetEnumerator
+                    While enumItems.MoveNext
                         Try
-                            Dim arrtab As String()
-                            arrtab = enumArrTabsToHide.Current.ToString.Split(New Char() {CChar(",")})
+                            Dim arrEntry As String()
+                            arrEntry = enumItems.Current.ToString.Split(New Char() {CChar(",")})
 
-                            If arrtab.GetUpperBound(0) = 2 Then
-                                If arrtab(0) = "1" Then 'Company
+                            If arrEntry.GetUpperBound(0) = 2 Then
+                                If arrEntry(0) = "1" Then 'Company
 
-                                    Dim FenmelixControl As New FenmelixControl(arrtab(1), arrtab(2))
+                                    Dim FenmelixControl As New FenmelixControl(arrEntry(1), arrEntry(2))
                                     FenmelixControl.Enabled = Action = Action.Enable
                                 End If
                             End If
                         Catch ex As Exception
-                            Log.Write(enumArrTabsToHide.Current.ToString & ": " & ex.Message)
+                            Log.Write(enumItems.Current.ToString & ": " & ex.Message)
                         End Try
                     End While
                 End If
 
                 If FenmelixToHide.Count > 0 Then
-                    enumArrTabsToHide = FenmelixToHide.GetEnumerator
-                    While enumArrTabsToHide.MoveNext
+                    enumItems = FenmelixToHide.GetEnumerator
+                    While enumItems.MoveNext
                         Try
-                            Dim arrtab As String()
-                            arrtab = enumArrTabsToHide.Current.ToString.Split(New Char() {CChar(",")})
+                            Dim arrEntry As String()
+                            arrEntry = enumItems.Current.ToString.Split(New Char() {CChar(",")})
 
-                            If arrtab.GetUpperBound(0) = 2 Then
-                                If arrtab(0) = "1" Then 'Company
+                            If arrEntry.GetUpperBound(0) = 2 Then
+                                If arrEntry(0) = "1" Then 'Company
 
-                                    Dim FenmelixControl As New FenmelixControl(arrtab(1), arrtab(2))
+                                    Dim FenmelixControl As New FenmelixControl(arrEntry(1), arrEntry(2))
                                     FenmelixControl.Visible = Action = Action.Enable
                                 End If
                             End If
                         Catch ex As Exception
-                            Log.Write(enumArrTabsToHide.Current.ToString & ": " & ex.Message)
+                            Log.Write(enumItems.Current.ToString & ": " & ex.Message)
                         End Try
                     End While
                 End If
             ElseIf sCurrentViewName.IndexOf("GroupDetail") > -1 Then
-                enumArrTabsToHide = FieldsToFullyProtect.GetEnumerator
-                While enumArrTabsToHide.MoveNext
+                enumItems = FieldsToFullyProtect.GetEnumerator
+                While enumItems.MoveNext
                     Try
-                        Dim grp As New GroupComboBox(enumArrTabsToHide.Current.ToString, True)
+                        Dim grp As New GroupComboBox(enumItems.Current.ToString, True)
 
-                        If enumArrTabsToHide.Current.ToString = "TBL_GROUP.RECORDMANAGER" _
-                        Or enumArrTabsToHide.Current.ToString = "TBL_GROUP.ACCESS" Then
+                        If enumItems.Current.ToString = "TBL_GROUP.RECORDMANAGER" _
+                        Or enumItems.Current.ToString = "TBL_GROUP.ACCESS" Then
                             grp.Visible = Action = Action.Enable
                         Else
                             grp.Enabled = Action = Action.Enable
                         End If
                     Catch ex As Exception
-                        Log.Write(enumArrTabsToHide.Current.ToString & ": " & ex.Message)
+                        Log.Write(enumItems.Current.ToString & ": " & ex.Message)
                     End Try
                 End While
 
                 If FenmelixFullyProtect.Count > 0 Then
-                    enumArrTabsToHide = FenmelixFullyProtect.GetEnumerator
-                    While enumArrTabsToHide.MoveNext
+                    enumItems = FenmelixFullyProtect.GetEnumerator
+                    While enumItems.MoveNext
                         Try
-                            Dim arrtab As String()
-                            arrtab = enumArrTabsToHide.Current.ToString.Split(New Char() {CChar(",")})
+                            Dim arrEntry As String()
+                            arrEntry = enumItems.Current.ToString.Split(New Char() {CChar(",")})
 
-                            If arrtab.GetUpperBound(0) = 2 Then
-                                If arrtab(0) = "2" Then 'Group
+                            If arrEntry.GetUpperBound(0) = 2 Then
+                                If arrEntry(0) = "2" Then 'Group
 
-                                    Dim FenmelixControl As New FenmelixControl(arrtab(1), arrtab(2))
+                                    Dim FenmelixControl As New FenmelixControl(arrEntry(1), arrEntry(2))
                                     FenmelixControl.Enabled = Action = Action.Enable
                                 End If
                             End If
                         Catch ex As Exception
-                            Log.Write(enumArrTabsToHide.Current.ToString & ": " & ex.Message)
+                            Log.Write(enumItems.Current.ToString & ": " & ex.Message)
                         End Try
                     End While
                 End If
 
                 If FenmelixToHide.Count > 0 Then
-                    enumArrTabsToHide = FenmelixToHide.GetEnumerator
-                    While enumArrTabsToHide.MoveNext
+                    enumItems = FenmelixToHide.GetEnumerator
+                    While enumItems.MoveNext
                         Try
-                            Dim arrtab As String()
-                            arrtab = enumArrTabsToHide.Current.ToString.Split(New Char() {CChar(",")})
+                            Dim arrEntry As String()
+                            arrEntry = enumItems.Current.ToString.Split(New Char() {CChar(",")})
 
-                            If arrtab.GetUpperBound(0) = 2 Then
-                                If arrtab(0) = "2" Then 'Group
+                            If arrEntry.GetUpperBound(0) = 2 Then
+                                If arrEntry(0) = "2" Then 'Group
 
-                                    Dim FenmelixControl As New FenmelixControl(arrtab(1), arrtab(2))
+                                    Dim FenmelixControl As New FenmelixControl(arrEntry(1), arrEntry(2))
                                     FenmelixControl.Visible = Action = Action.Enable
                                 End If
                             End If
                         Catch ex As Exception
-                            Log.Write(enumArrTabsToHide.Current.ToString & ": " & ex.Message)
+                            Log.Write(enumItems.Current.ToString & ": " & ex.Message)
                         End Try
                     End While
                 End If
@@ -491,20 +491,20 @@ Module modProtection
         If FieldsToInitProtect.Count = 0 Then
 
         Else
-            Dim enumArrTabsToHide As IEnumerator
-            Dim sCurrentGroupView As String = ACTAPP.CurrentViewName
-            If sCurrentGroupView Is Nothing Then
+            Dim enumItems As IEnumerator
+            Dim sCurrentViewName As String = ACTAPP.CurrentViewName
+            If sCurrentViewName Is Nothing Then
                 Exit Sub
             End If
 
-            If sCurrentGroupView.IndexOf("ContactDetail") > -1 Then
+            If sCurrentViewName.IndexOf("ContactDetail") > -1 Then
 
 
-                enumArrTabsToHide = FieldsToInitProtect.GetEnumerator
+                enumItems = FieldsToInitProtect.GetEnumerator
 
-                While enumArrTabsToHide.MoveNext
+                While enumItems.MoveNext
                     Try
-                        Dim contactCbo As New ContactComboBox(enumArrTabsToHide.Current.ToString, False)
+                        Dim contactCbo As New ContactComboBox(enumItems.Current.ToString, False)
                         If contactCbo.LayoutControl.GetType.ToString = "Act.Framework.ComponentModel.ContactCheckBox" Then
                             ' A check box counts as empty while its value is "False". Example:
                             ' Disable on an unchecked box leaves it enabled; once it is "True", it
@@ -519,12 +519,12 @@ Module modProtection
 
                     End Try
                 End While
-            ElseIf sCurrentGroupView.IndexOf("CompanyDetail") > -1 Then
+            ElseIf sCurrentViewName.IndexOf("CompanyDetail") > -1 Then
 
-                enumArrTabsToHide = FieldsToInitProtect.GetEnumerator
-                While enumArrTabsToHide.MoveNext
+                enumItems = FieldsToInitProtect.GetEnumerator
+                While enumItems.MoveNext
                     Try
-                        Dim comp As New CompanyComboBox(enumArrTabsToHide.Current.ToString, False)
+                        Dim comp As New CompanyComboBox(enumItems.Current.ToString, False)
                         If comp.LayoutControl.GetType.ToString = "Act.Framework.ComponentModel.CompanyCheckBox" Then
                             comp.Enabled = Action = Action.Enable Or comp.Value = "False"
                         Else
@@ -536,12 +536,12 @@ Module modProtection
                     End Try
                 End While
 
-            ElseIf sCurrentGroupView.IndexOf("GroupDetail") > -1 Then
+            ElseIf sCurrentViewName.IndexOf("GroupDetail") > -1 Then
 
-                enumArrTabsToHide = FieldsToInitProtect.GetEnumerator
-                While enumArrTabsToHide.MoveNext
+                enumItems = FieldsToInitProtect.GetEnumerator
+                While enumItems.MoveNext
                     Try
-                        Dim grp As New GroupComboBox(enumArrTabsToHide.Current.ToString, False)
+                        Dim grp As New GroupComboBox(enumItems.Current.ToString, False)
                         If grp.LayoutControl.GetType.ToString = "Act.Framework.ComponentModel.GroupCheckBox" Then
                             grp.Enabled = Action = Action.Enable Or grp.Value = "False"
                         Else
@@ -562,10 +562,10 @@ Module modProtection
         'refresh "fake" controls
         'spin through each control in this ACT form.
 
-        Dim sCurrentGroupView As String = ACTAPP.CurrentViewName
-        If sCurrentGroupView Is Nothing Then Exit Sub
+        Dim sCurrentViewName As String = ACTAPP.CurrentViewName
+        If sCurrentViewName Is Nothing Then Exit Sub
 
-        If sCurrentGroupView.IndexOf("ContactDetail") > -1 Then
+        If sCurrentViewName.IndexOf("ContactDetail") > -1 Then
             'loop through all of the "true/false" controls
 
             Dim iCtrl As Integer
@@ -577,7 +577,7 @@ Module modProtection
                     If contactCbo.Value = True Then
                         ' Resource names are the root namespace plus the file name; renaming the
                         ' embedded image makes this throw, and the Catch then ends the loop.
-                        arrContactCheckBoxes(iCtrl).Image = CType(Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.checked.gif")), Image)
+                        arrContactCheckBoxes(iCtrl).Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.checked.gif"))
                         arrContactCheckBoxes(iCtrl).visible = True
                         contactCbo.Visible = False
                     Else
@@ -588,7 +588,7 @@ Module modProtection
                             arrContactCheckBoxes(iCtrl).visible = False
                         Else
                             arrContactCheckBoxes(iCtrl).visible = True
-                            arrContactCheckBoxes(iCtrl).Image = CType(Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.unchecked.gif")), Image)
+                            arrContactCheckBoxes(iCtrl).Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.unchecked.gif"))
                         End If
                     End If
                 Next
@@ -622,20 +622,20 @@ Module modProtection
                 'stored in the arraylist properly
             End Try
 
-        ElseIf sCurrentGroupView.IndexOf("CompanyDetail") > -1 Then
+        ElseIf sCurrentViewName.IndexOf("CompanyDetail") > -1 Then
 
             Dim iCtrl As Integer
-            Dim compnayCbo As CompanyComboBox
+            Dim companyCbo As CompanyComboBox
             Try
                 For iCtrl = 0 To arrCompanyCheckBoxes.Count - 1
-                    compnayCbo = CType(arrCompanyCheckBoxes(iCtrl).Tag, CompanyComboBox)
-                    If compnayCbo.Value = True Then
+                    companyCbo = CType(arrCompanyCheckBoxes(iCtrl).Tag, CompanyComboBox)
+                    If companyCbo.Value = True Then
                         arrCompanyCheckBoxes(iCtrl).CheckState = CheckState.Checked
                         arrCompanyCheckBoxes(iCtrl).Visible = True
-                        compnayCbo.Visible = False
+                        companyCbo.Visible = False
                     Else
-                        If Not compnayCbo.FullProtect Then
-                            compnayCbo.Visible = True
+                        If Not companyCbo.FullProtect Then
+                            companyCbo.Visible = True
                             arrCompanyCheckBoxes(iCtrl).visible = False
                         Else
                             arrCompanyCheckBoxes(iCtrl).CheckState = CheckState.Unchecked
@@ -674,7 +674,7 @@ Module modProtection
                 'stored in the arraylist properly
             End Try
 
-        ElseIf sCurrentGroupView.IndexOf("GroupDetail") > -1 Then
+        ElseIf sCurrentViewName.IndexOf("GroupDetail") > -1 Then
 
             Dim iCtrl As Integer
             Dim groupCbo As GroupComboBox
@@ -767,7 +767,7 @@ Module modProtection
                     enumArrTabsToHide = TabsToHide.GetEnumerator
                     While enumArrTabsToHide.MoveNext
                         Try
-                            Dim lt As New LayoutTabPage(enumArrTabsToHide.Current.ToString, 0)
+                            Dim lt As New LayoutTabPage(enumArrTabsToHide.Current.ToString, Act.Framework.RecordType.Contact)
 
                             Dim tb As TabControl = lt.Parent
 
@@ -1081,11 +1081,11 @@ Module modProtection
 
             menuToHideCol.AddRange(menuToHide)
 
-            ' ACTAPP1 is declared as Object, so these members are resolved at run time.
-            For i = 0 To CInt(ACTAPP1.MenuToolbarManager.Items.Count - 1)
-                If menuToHideCol.Contains(ACTAPP1.MenuToolbarManager.Items(i).Name) Then
-                    ACTAPP1.MenuToolbarManager.Items(i).Enabled = False
-                    ReturnedArraylist.Add(ACTAPP1.MenuToolbarManager.Items(i))
+            ' ACTAPPLateBound is declared as Object, so these members are resolved at run time.
+            For i = 0 To CInt(ACTAPPLateBound.MenuToolbarManager.Items.Count - 1)
+                If menuToHideCol.Contains(ACTAPPLateBound.MenuToolbarManager.Items(i).Name) Then
+                    ACTAPPLateBound.MenuToolbarManager.Items(i).Enabled = False
+                    ReturnedArraylist.Add(ACTAPPLateBound.MenuToolbarManager.Items(i))
                 End If
             Next
 
