@@ -19,8 +19,8 @@ Public Class CompanyComboBox
 
         _Field = Field
         _cbo = GetCbo(_Field)
-        _origForeColor = If(_cbo.ForeColor, Nothing)
-        _OrigBackColor = If(_cbo.BackColor, Nothing)
+        _origForeColor = _cbo.ForeColor
+        _OrigBackColor = _cbo.BackColor
         _FullProtect = FullProtect
 
     End Sub
@@ -32,8 +32,8 @@ Public Class CompanyComboBox
         End If
         _Field = cbo.CompanyFieldDescriptor()
         _cbo = cbo
-        _origForeColor = If(_cbo.ForeColor, Nothing)
-        _OrigBackColor = If(_cbo.BackColor, Nothing)
+        _origForeColor = _cbo.ForeColor
+        _OrigBackColor = _cbo.BackColor
         _FullProtect = FullProtect
 
     End Sub
@@ -45,8 +45,8 @@ Public Class CompanyComboBox
         End If
         _Field = Convert(Field)
         _cbo = GetCbo(_Field)
-        _origForeColor = If(_cbo.ForeColor, Nothing)
-        _OrigBackColor = If(_cbo.BackColor, Nothing)
+        _origForeColor = _cbo.ForeColor
+        _OrigBackColor = _cbo.BackColor
         _FullProtect = FullProtect
     End Sub
 
@@ -62,8 +62,8 @@ Public Class CompanyComboBox
             Me._Field = Nothing
             Me._cbo = GetNavComboBox()
             If _cbo IsNot Nothing Then
-                _origForeColor = If(_cbo.ForeColor, Nothing)
-                _OrigBackColor = If(_cbo.BackColor, Nothing)
+                _origForeColor = _cbo.ForeColor
+                _OrigBackColor = _cbo.BackColor
             End If
             _FullProtect = FullProtect
         Else
@@ -71,8 +71,8 @@ Public Class CompanyComboBox
             Try
                 Me._Field = Plugin.ACTAPP.ActFramework.Companies.GetCompanyFieldDescriptor(FieldName)
                 Me._cbo = GetCbo(_Field)
-                _origForeColor = If(_cbo.ForeColor, Nothing)
-                _OrigBackColor = If(_cbo.BackColor, Nothing)
+                _origForeColor = _cbo.ForeColor
+                _OrigBackColor = _cbo.BackColor
                 _FullProtect = FullProtect
             Catch ex As Exception
                 ' If the descriptor lookup or the control scan throws, only the record manager
@@ -83,8 +83,8 @@ Public Class CompanyComboBox
                     _FullProtect = FullProtect
                     ' Colours are captured only when the fallback search actually found a control.
                     If _cbo IsNot Nothing Then
-                        _origForeColor = If(_cbo.ForeColor, Nothing)
-                        _OrigBackColor = If(_cbo.BackColor, Nothing)
+                        _origForeColor = _cbo.ForeColor
+                        _OrigBackColor = _cbo.BackColor
 
                     End If
                 Else
@@ -148,9 +148,8 @@ Public Class CompanyComboBox
                     ' its current checked state at the same spot. The image's Tag holds this
                     ' wrapper, and the image is recorded in Plugin.arrCompanyCheckBoxes. An image
                     ' that an earlier disable placed is used again.
-                    Dim llc As Object = _cbo
                     Dim pb As PictureBox = clsScan.GetOverlay(_cbo)
-                    If llc.Checked Then
+                    If _cbo.Checked Then
                         pb.Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.checked.gif"))
                     Else
                         pb.Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.unchecked.gif"))
@@ -172,19 +171,13 @@ Public Class CompanyComboBox
                 End If
             ElseIf _cbo.GetType().ToString() = "Act.Framework.ComponentModel.CompanyMemoControl" Then
                 If Not value Then
-                    Dim memoLL As Object
-
-
-                    memoLL = _cbo
                     ' The memo stays enabled but becomes read-only. The grey background only makes
                     ' it look disabled.
-                    memoLL.BackColor = System.Drawing.SystemColors.Control
-                    memoLL.ReadOnly = True
+                    _cbo.BackColor = System.Drawing.SystemColors.Control
+                    _cbo.ReadOnly = True
                 Else
-                    Dim memoLL As Object
-                    memoLL = _cbo
-                    memoLL.BackColor = System.Drawing.SystemColors.Window
-                    memoLL.ReadOnly = False
+                    _cbo.BackColor = System.Drawing.SystemColors.Window
+                    _cbo.ReadOnly = False
                 End If
 
 
@@ -280,11 +273,8 @@ Public Class CompanyComboBox
     End Function
 
     Private Function Convert(ByVal Field As Act.Framework.Database.FieldDescriptor) As Act.Framework.Companies.CompanyFieldDescriptor
-        Dim cfd As Act.Framework.Companies.CompanyFieldDescriptor
-
         ' The company descriptor is looked up by its "Table.Column" name.
-        cfd = Plugin.ACTAPP.ActFramework.Companies.GetCompanyFieldDescriptor(Field.TableName & "." & Field.ColumnName)
-        Convert = cfd
+        Convert = Plugin.ACTAPP.ActFramework.Companies.GetCompanyFieldDescriptor(Field.TableName & "." & Field.ColumnName)
     End Function
 
     Private Function GetCbo(ByVal Field As Act.Framework.Companies.CompanyFieldDescriptor) As Object

@@ -213,10 +213,9 @@ Public Class ContactComboBox
                     ' checked state. The picture is tagged with this wrapper and kept in
                     ' Plugin.arrContactCheckBoxes so it can be found again by field name. A picture
                     ' that an earlier disable placed is used again.
-                    Dim _chk As Object = _cbo
                     Dim pb As PictureBox = clsScan.GetOverlay(_cbo)
 
-                    If _chk.Checked Then
+                    If _cbo.Checked Then
                         pb.Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.checked.gif"))
                     Else
                         pb.Image = Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("Interop.SHReader.unchecked.gif"))
@@ -235,15 +234,13 @@ Public Class ContactComboBox
                 End If
             ElseIf _cbo.GetType.ToString = "Act.Framework.ComponentModel.ContactMemoControl" Then
                 If Not value Then
-                    Dim _txt As Object = _cbo
                     ' Memo fields are made read-only rather than disabled, with the grey back
                     ' color giving the disabled look.
-                    _txt.BackColor = SystemColors.Control
-                    _txt.ReadOnly = True
+                    _cbo.BackColor = SystemColors.Control
+                    _cbo.ReadOnly = True
                 Else
-                    Dim _txt As Object = _cbo
-                    _txt.BackColor = SystemColors.Window
-                    _txt.ReadOnly = False
+                    _cbo.BackColor = SystemColors.Window
+                    _cbo.ReadOnly = False
                 End If
             ElseIf _cbo.GetType.ToString = "Act.Framework.ComponentModel.ContactPictureBox" Then
                 If Not value Then
@@ -366,9 +363,9 @@ Public Class ContactComboBox
     End Function
 
     Private Function GetCbo(ByVal Field As ContactFieldDescriptor)
-        Dim _cbo As Object
-        clsScan.ScanForFieldControl(_cbo, cControl, Field)
-        Return _cbo
+        Dim cbo As Object
+        clsScan.ScanForFieldControl(cbo, cControl, Field)
+        Return cbo
     End Function
 
 End Class

@@ -23,7 +23,7 @@ Public Class FenmelixControl
             ' The control must expose ContactFieldDescriptor. The value comes from the current
             ' contact, converted with CStr.
             fd = _Control.ContactFieldDescriptor
-            Return CStr(CType(fd, Act.Framework.MutableEntities.MutableEntityFieldDescriptor).GetValue(ACTAPP.ApplicationState.CurrentContact))
+            Return CStr(fd.GetValue(ACTAPP.ApplicationState.CurrentContact))
         End Get
     End Property
 
@@ -71,9 +71,9 @@ Public Class FenmelixControl
         Dim ctlContainer As ContainerControl = CType(ACTAPP.CurrentView, ContainerControl)
 
         If Not ctlContainer Is Nothing Then
-            Dim crtl As Object
-            clsScan.GetControlByType(crtl, ctlContainer, TypeName, Name)
-            Return crtl
+            Dim ctrl As Object
+            clsScan.GetControlByType(ctrl, ctlContainer, TypeName, Name)
+            Return ctrl
         End If
 
     End Function

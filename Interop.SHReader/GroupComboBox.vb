@@ -124,11 +124,9 @@ Public Class GroupComboBox
     End Sub
 
     Private Function Convert(ByVal Field As FieldDescriptor) As GroupFieldDescriptor
-        Dim gfd As GroupFieldDescriptor
         ' Looks up the descriptor again by its combined name, e.g. table "TBL_GROUP" and column
         ' "ACCESS" give "TBL_GROUP.ACCESS".
-        gfd = ACTAPP.ActFramework.Groups.GetGroupFieldDescriptor(Field.TableName & "." & Field.ColumnName)
-        Return gfd
+        Return ACTAPP.ActFramework.Groups.GetGroupFieldDescriptor(Field.TableName & "." & Field.ColumnName)
     End Function
 
     Public Property Value() As Object
@@ -138,7 +136,7 @@ Public Class GroupComboBox
             If Not _Field Is Nothing Then
                 ' Reads from the current group through the mutable entity descriptor. The setter
                 ' only writes the control's text, not the record.
-                Return CType(_Field, Act.Framework.MutableEntities.MutableEntityFieldDescriptor).GetValue(ACTAPP.ApplicationState.CurrentGroup)
+                Return _Field.GetValue(ACTAPP.ApplicationState.CurrentGroup)
             Else
                 Return Nothing
             End If
@@ -190,11 +188,8 @@ Public Class GroupComboBox
                 ' to this wrapper; a picture that an earlier disable placed is used again.
                 If IsEnabled = False Then
 
-                    Dim c As Object
-                    c = _cbo
-
                     Dim pb As PictureBox = clsScan.GetOverlay(_cbo)
-                    If c.Checked Then
+                    If _cbo.Checked Then
                         pb.Image = System.Drawing.Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("Interop.SHReader.checked.gif"))
                     Else
                         pb.Image = System.Drawing.Image.FromStream(System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("Interop.SHReader.unchecked.gif"))
@@ -227,15 +222,11 @@ Public Class GroupComboBox
                 ' Memo controls stay enabled but become read-only. The back colour shows the
                 ' state.
                 If IsEnabled = False Then
-                    Dim c As Object
-                    c = _cbo
-                    c.BackColor = SystemColors.Control
-                    c.ReadOnly = True
+                    _cbo.BackColor = SystemColors.Control
+                    _cbo.ReadOnly = True
                 Else
-                    Dim c As Object
-                    c = _cbo
-                    c.BackColor = SystemColors.Window
-                    c.ReadOnly = False
+                    _cbo.BackColor = SystemColors.Window
+                    _cbo.ReadOnly = False
                 End If
 
             ElseIf _cbo.GetType.ToString = "Act.Framework.ComponentModel.GroupPictureBox" Then
