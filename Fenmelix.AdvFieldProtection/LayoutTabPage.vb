@@ -235,8 +235,8 @@ Public Class LayoutTabPage
 
             For i = 0 To s.GetUpperBound(0)
                 If s(i) <> "" Then
-                    Dim obj1 As New LayoutTabPage(ViewType, s(i))
-                    arTabs.Add(obj1.TabPage)
+                    Dim ltp As New LayoutTabPage(ViewType, s(i))
+                    arTabs.Add(ltp.TabPage)
                 End If
             Next
 

@@ -58,7 +58,7 @@ Public Class frmFenmelixControls
 
             ' Keys read "view,TypeName,Name", e.g. view 2 and a TextBox named txtCity give
             ' "2,TextBox,txtCity". A key found in both stored lists is shown as protected only.
-            If _arrFullProtect.Contains(CStr(_iView) & "," & CType(_arrControls(i), Object).GetType.Name & "," & _arrControls(i).Name) Then
+            If _arrFullProtect.Contains(CStr(_iView) & "," & _arrControls(i).GetType.Name & "," & _arrControls(i).Name) Then
 
                 If Not TypeToNotList.Contains(_arrControls(i).GetType.Name) Then _
                 lstFullProtect.Items.Add(_arrControls(i), True)
@@ -66,7 +66,7 @@ Public Class frmFenmelixControls
                 lstHide.Items.Add(_arrControls(i), False)
 
 
-            ElseIf _arrHide.Contains(CStr(_iView) & "," & CType(_arrControls(i), Object).GetType.Name & "," & _arrControls(i).Name) Then
+            ElseIf _arrHide.Contains(CStr(_iView) & "," & _arrControls(i).GetType.Name & "," & _arrControls(i).Name) Then
 
                 If Not TypeToNotList.Contains(_arrControls(i).GetType.Name) Then _
                 lstFullProtect.Items.Add(_arrControls(i), False)

@@ -13,7 +13,7 @@ Public Class frmLogin
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
         ' Count grows on every OK press, so the fourth wrong password cancels the dialog and four
         ' tries are allowed in all.

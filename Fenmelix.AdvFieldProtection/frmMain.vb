@@ -116,11 +116,7 @@ Public Class frmMain
             Dim bounds As Rectangle = lvItem.Bounds
             ' The editor covers the scheme column on the clicked row and starts where that
             ' column starts.
-            Dim rectangle As New Rectangle(pxEdit, bounds.Y, Me.lvwUsers.Columns(cColumnWithCombo).Width, bounds.Height)
-
-            Dim r As Rectangle
-
-            r = rectangle
+            Dim r As New Rectangle(pxEdit, bounds.Y, Me.lvwUsers.Columns(cColumnWithCombo).Width, bounds.Height)
 
             ' Adjust for if the edited value is scrolled out of view
             If r.Left + Me.lvwUsers.Columns(cColumnWithCombo).Width < 0 Then
@@ -266,19 +262,19 @@ Public Class frmMain
             End If
         End If
 
-        ' These are parallel arrays, pairing UsersKey(i) with Users(i). With no rows, both are
-        ' empty.
-        Dim Users(lvwUsers.Items.Count - 1) As String
+        ' These are parallel arrays, pairing UsersKey(i) with UsersScheme(i). With no rows, both
+        ' are empty.
+        Dim UsersScheme(lvwUsers.Items.Count - 1) As String
         Dim UsersKey(lvwUsers.Items.Count - 1) As String
 
         Dim i As Integer
 
         For i = 0 To lvwUsers.Items.Count - 1
             UsersKey(i) = lvwUsers.Items(i).SubItems(0).Text
-            Users(i) = lvwUsers.Items(i).SubItems(2).Text
+            UsersScheme(i) = lvwUsers.Items(i).SubItems(cColumnWithCombo).Text
         Next
 
-        UserFileData.Save(UsersKey, Users)
+        UserFileData.Save(UsersKey, UsersScheme)
 
         ' Save column widths
         Key = Registry.CurrentUser.CreateSubKey(cAppKey & "\Application")

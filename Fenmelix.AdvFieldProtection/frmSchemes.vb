@@ -56,7 +56,7 @@ Public Class frmSchemes
     ''' Placeholder shown in txtName for an unnamed scheme. It is never accepted as a name.
     ''' </summary>
     Private cTypeAName As String = "<Type a name>"
-    Private cHasSavedChanges As Boolean = False 'used in btnCancel_Click
+    Private bHasSavedChanges As Boolean = False 'used in btnCancel_Click
     Private FieldDesc
     Private tTabPage As LayoutTabPage
     Private bMenuDisable As Boolean
@@ -125,7 +125,7 @@ Public Class frmSchemes
     ''' </summary>
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         ' If nothing was saved, the button's Cancel DialogResult just closes the form.
-        If cHasSavedChanges Then
+        If bHasSavedChanges Then
             If MessageBox.Show("Do you want to cancel all changes made?", Plugin.cAppName, MessageBoxButtons.YesNo, MessageBoxIcon.Question, _
             MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
                 ' Yes writes back the file as it was when the editor opened and replaces the
@@ -589,7 +589,7 @@ Public Class frmSchemes
             arrTabsToHide, arrFenmelixToFullyProtect, arrFenmelixToHide, chkMenus.Checked, chkRecordMgrFull.Checked, _
             chkRecordManagerInit.Checked, chkRecordManagerTabs.Checked)
         Plugin.DataFileData.Save()
-        cHasSavedChanges = True
+        bHasSavedChanges = True
         ' bSkip stops the repopulated combo from re-entering cboSchemes_SelectedIndexChanged.
         ' Populate_cboSchemes reloads the arrays for newCboValue itself.
         bSkip = True
