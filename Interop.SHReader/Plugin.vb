@@ -417,7 +417,7 @@ Public Class Plugin
 					End If
 
 					If eProtection = clsSelderio.Protection.On Then
-						' We do not check bRecordManagerFull OR bRecordManagerInit.
+						' We do not check bRecordMgrFull OR bRecordMgrInit.
 						' Protect everything
 						ProtectFullFields(Action.Disable, arrFieldsToFullyProtect, arrFenmelixToFullyProtect, arrFenmelixToHide)
 						ProtectInitFields(Action.Disable, arrFieldsToInitProtect)
@@ -535,7 +535,7 @@ Public Class Plugin
 				End If
 
 				If eProtection = clsSelderio.Protection.On Then
-					' We do not check bRecordManagerFull OR bRecordManagerInit.
+					' We do not check bRecordMgrFull OR bRecordMgrInit.
 					' Protect everything
                     ProtectFullFields(Action.Disable, arrFieldsToFullyProtect, arrFenmelixToFullyProtect, arrFenmelixToHide)
 					ProtectInitFields(Action.Disable, arrFieldsToInitProtect)
@@ -642,7 +642,7 @@ Public Class Plugin
 				End If
 
 				If eProtection = clsSelderio.Protection.On Then
-					' We do not check bRecordManagerFull OR bRecordManagerInit.
+					' We do not check bRecordMgrFull OR bRecordMgrInit.
 					' Protect everything
                     ProtectFullFields(Action.Disable, arrFieldsToFullyProtect, arrFenmelixToFullyProtect, arrFenmelixToHide)
 					ProtectInitFields(Action.Disable, arrFieldsToInitProtect)

@@ -133,7 +133,6 @@ Public Class clsDataFileData
     Public Function IsMenuHide(ByVal SchemeName As String) As Boolean
         Dim SchemeData As String = _SchemeHashTable(SchemeName)
         Dim iSchemeData As Object = SchemeData.Split(_SepBetweenCategories.ToCharArray)
-        Dim theArrList As New ArrayList
 
         Try
             Return CBool(iSchemeData(5) = "True")
@@ -145,7 +144,7 @@ Public Class clsDataFileData
     Public Function IsRecordManagerBased(ByVal SchemeName As String, ByVal ProtectType As ProtectType) As Object
         Dim SchemeData As String = _SchemeHashTable(SchemeName)
         Dim iSchemeData As Object = SchemeData.Split(_SepBetweenCategories.ToCharArray)
-        Dim theArrList As New ArrayList, RecMgrSettings As String
+        Dim RecMgrSettings As String
 
         Try
             RecMgrSettings = iSchemeData(6)

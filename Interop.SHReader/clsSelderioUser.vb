@@ -75,7 +75,7 @@ Public Class clsSelderioUser
 					' An empty or Nothing value returns False. Otherwise the comparison
 					' ignores case, so "ALL" also counts.
 					If s <> String.Empty Then
-						Return s.ToString.ToLower = "all"
+						Return s.ToLower = "all"
 					Else
 						Return False
 					End If
@@ -92,7 +92,7 @@ Public Class clsSelderioUser
 					' Only Nothing is excluded here, but an empty value still compares unequal
 					' to "all" and gives False.
 					If s IsNot Nothing Then
-						Return s.ToString.ToLower = "all"
+						Return s.ToLower = "all"
 					Else
 						Return False
 					End If

@@ -22,17 +22,17 @@ Module modGetCurrentView
 	Public Function GetCurrentView() As View
 
 
-		Dim strTag As String = Plugin.ACTAPP.CurrentViewName.ToLower
+		Dim sViewName As String = Plugin.ACTAPP.CurrentViewName.ToLower
 
-		If strTag = "act.ui.icontactdetailview" Then : Return View.ContactDetailView
-		ElseIf strTag = "act.ui.igroupdetailview" Then : Return View.GroupDetailView
-		ElseIf strTag = "act.ui.icompanydetailview" Then : Return View.CompanyDetailView
-		ElseIf strTag = "act.ui.icontactlistview" Then : Return View.ContactListView
-		ElseIf strTag = "act.ui.igrouplistview" Then : Return View.GroupListView
-		ElseIf strTag = "act.ui.icompanylistview" Then : Return View.CompanyListView
-		ElseIf strTag = "act.ui.icalendarview" Then : Return View.CalendarView
-		ElseIf strTag = "act.ui.itaskview" Then : Return View.TaskView
-		ElseIf strTag = "act.ui.iopportunityview" Then : Return View.OpportunityView
+		If sViewName = "act.ui.icontactdetailview" Then : Return View.ContactDetailView
+		ElseIf sViewName = "act.ui.igroupdetailview" Then : Return View.GroupDetailView
+		ElseIf sViewName = "act.ui.icompanydetailview" Then : Return View.CompanyDetailView
+		ElseIf sViewName = "act.ui.icontactlistview" Then : Return View.ContactListView
+		ElseIf sViewName = "act.ui.igrouplistview" Then : Return View.GroupListView
+		ElseIf sViewName = "act.ui.icompanylistview" Then : Return View.CompanyListView
+		ElseIf sViewName = "act.ui.icalendarview" Then : Return View.CalendarView
+		ElseIf sViewName = "act.ui.itaskview" Then : Return View.TaskView
+		ElseIf sViewName = "act.ui.iopportunityview" Then : Return View.OpportunityView
 		End If
 
 	End Function

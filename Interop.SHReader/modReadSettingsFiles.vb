@@ -16,15 +16,15 @@ Public Module modReadSettingsFiles
 		' Each file holds one line of encrypted tokens separated by ":", the password first. Only
 		' the password token is replaced; the other tokens are written back unchanged.
 		For Each FileLocation As String In New String() {SchemeFileLocation, UserFileLocation}
-			Dim rest1 As String
+			Dim FirstLine As String
 			Using r As New StreamReader(FileLocation)
-				rest1 = r.ReadLine
+				FirstLine = r.ReadLine
 			End Using
 
 			' The reader is closed before the file is reopened for writing.
 			Using w As StreamWriter = File.CreateText(FileLocation)
-				If rest1 <> "" AndAlso rest1.IndexOf(":") > -1 Then
-					w.WriteLine(s & rest1.Substring(rest1.IndexOf(":")))
+				If FirstLine <> "" AndAlso FirstLine.IndexOf(":") > -1 Then
+					w.WriteLine(s & FirstLine.Substring(FirstLine.IndexOf(":")))
 				Else
 					w.WriteLine(s)
 				End If

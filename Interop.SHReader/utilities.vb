@@ -58,11 +58,11 @@ Public Class clsSelderioContact
             Else
                 If _Contact Is Nothing Then
                 Else
-                    Dim strTag As String = FirmenLevelValue
+                    Dim sValue As String = FirmenLevelValue
                     ' VB treats a Nothing string as equal to String.Empty here, so an unset
                     ' field also takes the False branch.
-                    If strTag <> String.Empty Then
-                        Return (strTag.ToString.ToLower = "all")
+                    If sValue <> String.Empty Then
+                        Return (sValue.ToLower = "all")
                     Else
                         Return False
                     End If
@@ -81,11 +81,11 @@ Public Class clsSelderioContact
             Else
                 If _Contact Is Nothing Then
                 Else
-                    Dim strTag As String = VertriebsLevelValue
-                    If strTag Is Nothing Then
+                    Dim sValue As String = VertriebsLevelValue
+                    If sValue Is Nothing Then
                         Return False
                     Else
-                        Return (strTag.ToString.ToLower = "all")
+                        Return (sValue.ToLower = "all")
                     End If
                 End If
             End If
@@ -176,9 +176,9 @@ Public Class clsSelderioCompany
             Else
                 If _Company Is Nothing Then
                 Else
-                    Dim strTag As String = FirmenLevelValue
-                    If strTag <> String.Empty Then
-                        Return (strTag.ToString.ToLower = "all")
+                    Dim sValue As String = FirmenLevelValue
+                    If sValue <> String.Empty Then
+                        Return (sValue.ToLower = "all")
                     Else
                         Return False
                     End If
@@ -193,11 +193,11 @@ Public Class clsSelderioCompany
             Else
                 If _Company Is Nothing Then
                 Else
-                    Dim strTag As String = VertriebsLevelValue
-                    If strTag Is Nothing Then
+                    Dim sValue As String = VertriebsLevelValue
+                    If sValue Is Nothing Then
                         Return False
                     Else
-                        Return (strTag.ToString.ToLower = "all")
+                        Return (sValue.ToLower = "all")
                     End If
                 End If
             End If
@@ -284,9 +284,9 @@ Public Class clsSelderioGroup
             Else
                 If _Group Is Nothing Then
                 Else
-                    Dim strTag As String = FirmenLevelValue
-                    If strTag <> String.Empty Then
-                        Return (strTag.ToString.ToLower = "all")
+                    Dim sValue As String = FirmenLevelValue
+                    If sValue <> String.Empty Then
+                        Return (sValue.ToLower = "all")
                     Else
                         Return False
                     End If
@@ -301,11 +301,11 @@ Public Class clsSelderioGroup
             Else
                 If _Group Is Nothing Then
                 Else
-                    Dim strTag As String = VertriebsLevelValue
-                    If strTag Is Nothing Then
+                    Dim sValue As String = VertriebsLevelValue
+                    If sValue Is Nothing Then
                         Return False
                     Else
-                        Return (strTag.ToString.ToLower = "all")
+                        Return (sValue.ToLower = "all")
                     End If
                 End If
             End If
