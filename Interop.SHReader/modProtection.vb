@@ -781,7 +781,7 @@ Module modProtection
 
                             ' Runs on every pass, so the parent's Tag always lists the tabs asked
                             ' to be hidden in this view.
-                            Update_TabCrtlTag(tb, lt)
+                            Update_TabCtrlTag(tb, lt)
                         Catch ex As Exception
                         End Try
                     End While
@@ -812,7 +812,7 @@ Module modProtection
                                 HiddenTabsCompanyPosition.Add(GetTabPosition(tb, lt.TabPage))
                             End If
 
-                            Update_TabCrtlTag(tb, lt)
+                            Update_TabCtrlTag(tb, lt)
                         Catch ex As Exception
                         End Try
                     End While
@@ -839,7 +839,7 @@ Module modProtection
                                 HiddenTabsGroupPosition.Add(GetTabPosition(tb, lt.TabPage))
                             End If
 
-                            Update_TabCrtlTag(tb, lt)
+                            Update_TabCtrlTag(tb, lt)
                         Catch ex As Exception
                         End Try
                     End While
@@ -866,7 +866,7 @@ Module modProtection
                         TabControl = CType(HiddenTabsContactParent(iIndexes(i)), TabControl)
                         position = CInt(HiddenTabsContactPosition(iIndexes(i)))
                         AddTabInPosition(TabControl, TabPage, position)
-                        ' Clears the "|name|" list built by Update_TabCrtlTag once the pages are
+                        ' Clears the "|name|" list built by Update_TabCtrlTag once the pages are
                         ' back.
                         TabControl.Tag = ""
                     Next
@@ -910,7 +910,7 @@ Module modProtection
     ''' Tag holds comma-separated "|name|" tokens, for example "|Notes|,|History|". The pipes keep
     ''' one name from matching inside a longer one, so "|Notes|" is not found in "|Notes History|".
     ''' </summary>
-    Private Sub Update_TabCrtlTag(ByVal tabctrl As TabControl, ByVal tab As LayoutTabPage)
+    Private Sub Update_TabCtrlTag(ByVal tabctrl As TabControl, ByVal tab As LayoutTabPage)
         If tabctrl.Tag Is Nothing Then
             tabctrl.Tag = "|" & tab.Text & "|"
         Else
